@@ -509,6 +509,10 @@ Public Class JF_GUIfrmTools
         Ok_Button_Clicked = 1
         Cancle_Clicked = -999
     End Enum
+    Public Enum LoadOrSave_Action
+        UserDefaultLoad
+        UserDefaultSave
+    End Enum
 #End Region
 
 #Region "Propertys"

@@ -378,6 +378,26 @@ Public Module JF_ToolsFile
         End Class
     End Class
 
+    'Definition einer Datei (Pfad und Namen); die Teile werden aus File_DPNE abgeleitet, "" für einen leeren Pfad
+    Public Class JF_FileDef_cls
+        Public Property File_DPNE As String = ""
+        Public ReadOnly Property File_DP As String
+            Get
+                Return If(File_DPNE = "", "", ParsePath_DP(File_DPNE))
+            End Get
+        End Property
+        Public ReadOnly Property File_NE As String
+            Get
+                Return If(File_DPNE = "", "", ParsePath_NE(File_DPNE))
+            End Get
+        End Property
+        Public ReadOnly Property File_E As String
+            Get
+                Return If(File_DPNE = "", "", ParsePath_E(File_DPNE))
+            End Get
+        End Property
+    End Class
+
     'Funktion gibt einen Filestream zurück, welcher den Zugriff auf die Datei ermöglicht. (wenn dies einmal klappt ist die Chance 99.99% das es auch beim zweiten Mal klappt)
     Public Function FileStreamGet(ByVal path_p As String, _
                                   Optional ByVal mode_p As System.IO.FileMode? = Nothing, _

@@ -686,4 +686,13 @@ Public Module JF_ToolsString
         Return bla 'Speicher problem, memory usage
     End Function
 
+    ''' <summary>
+    ''' Output lines "label.......: value", the label filled with dots to the first column.
+    ''' </summary>
+    Public Class StringFormatForOutput
+        Public Shared Function ObjectText(ByVal label_p As String, ByVal value_p As Object, ByVal col1Width_p As Integer) As String
+            Return StringPadRight(label_p, col1Width_p, "."c, ": ", "~"c) & Convert.ToString(value_p)
+        End Function
+    End Class
+
 End Module

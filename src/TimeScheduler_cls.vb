@@ -397,7 +397,7 @@ Public Class TimeScheduler_cls
                                  Dim TimeSt_Next_str = JF_ToolsString.StringFindNextWordBetweenWord(ScheduleSegmentNext.Trim, "TP=", " ", 1, 0, "")
                                  TimeSt_Next = JF_Tools.CTypeTryDefault(Of Date)(TimeSt_Next_str, #1/1/1900#)
                                  If TimeSt_Next.Year <= 1 Then
-                                    TimeSt_Next = Now.Date.AddTicks(TimeSt_Next.TimeOfDay.Ticks)
+                                    TimeSt_Next = TS_TimePoint.Date.AddTicks(TimeSt_Next.TimeOfDay.Ticks)
                                  End If
                               End If
 
