@@ -68,18 +68,15 @@ Public Module JF_ToolsFile
         Public ReadOnly Property ListOfString_LinesWithOutEmpty_TextString As String
             Get
                 Static ListOfString_LinesWithOutEmpty_TextString_lp As String = ""
-                ' The string is rebuilt only while the lines flag is still False. Reading the list
-                ' inside the loop sets that flag to True, so later calls return the stored string
-                ' until a reset clears the flag.
-                If ListOfString_LinesWithOutEmpty_TextLines_processed = False Then
-                    ListOfString_LinesWithOutEmpty_TextString_lp = ""
-                    For i As Integer = 0 To Me.ListOfString_LinesWithOutEmpty_TextLines.Count - 1
-                        If i > 0 Then
-                            ListOfString_LinesWithOutEmpty_TextString_lp &= ControlChars.CrLf
-                        End If
-                        ListOfString_LinesWithOutEmpty_TextString_lp &= Me.ListOfString_LinesWithOutEmpty_TextLines(i)
-                    Next
-                End If
+                ' Built from the list view on every read, so it matches that view whichever
+                ' of the two is read first.
+                ListOfString_LinesWithOutEmpty_TextString_lp = ""
+                For i As Integer = 0 To Me.ListOfString_LinesWithOutEmpty_TextLines.Count - 1
+                    If i > 0 Then
+                        ListOfString_LinesWithOutEmpty_TextString_lp &= ControlChars.CrLf
+                    End If
+                    ListOfString_LinesWithOutEmpty_TextString_lp &= Me.ListOfString_LinesWithOutEmpty_TextLines(i)
+                Next
                 Return ListOfString_LinesWithOutEmpty_TextString_lp.TrimEnd
             End Get
         End Property
@@ -112,17 +109,14 @@ Public Module JF_ToolsFile
         Public ReadOnly Property ListOfString_LinesWithOutEmptyOrCommentOut_TextString As String
             Get
                 Static ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp As String = ""
-                ' Same rule as above: rebuilding depends on the lines flag, which the list getter
-                ' sets to True on first use.
-                If ListOfString_LinesWithOutEmptyOrCommentOut_TextLines_processed = False Then
-                    ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp = ""
-                    For i As Integer = 0 To Me.ListOfString_LinesWithOutEmptyOrCommentOut_TextLines.Count - 1
-                        If i > 0 Then
-                            ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp &= ControlChars.CrLf
-                        End If
-                        ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp &= Me.ListOfString_LinesWithOutEmptyOrCommentOut_TextLines(i)
-                    Next
-                End If
+                ' Built from the list view on every read, as above.
+                ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp = ""
+                For i As Integer = 0 To Me.ListOfString_LinesWithOutEmptyOrCommentOut_TextLines.Count - 1
+                    If i > 0 Then
+                        ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp &= ControlChars.CrLf
+                    End If
+                    ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp &= Me.ListOfString_LinesWithOutEmptyOrCommentOut_TextLines(i)
+                Next
                 Return ListOfString_LinesWithOutEmptyOrCommentOut_TextString_lp.TrimEnd
             End Get
         End Property
@@ -150,17 +144,15 @@ Public Module JF_ToolsFile
         Public ReadOnly Property ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString As String
             Get
                 Static ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp As String = ""
-                ' Same rule: the list getter called in the loop sets the shared flag, so the
-                ' string is rebuilt at most once per reset.
-                If ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextLines_processed = False Then
-                    ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp = ""
-                    For i As Integer = 0 To Me.ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextLines.Count - 1
-                        If i > 0 Then
-                            ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp &= ControlChars.CrLf
-                        End If
-                        ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp &= Me.ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextLines(i)
-                    Next
-                End If
+                ' Built from the list view on every read, so it matches that view whichever
+                ' of the two is read first.
+                ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp = ""
+                For i As Integer = 0 To Me.ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextLines.Count - 1
+                    If i > 0 Then
+                        ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp &= ControlChars.CrLf
+                    End If
+                    ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp &= Me.ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextLines(i)
+                Next
                 Return ListOfString_LinesWithOutEmptyOrCommentOutWithOutExtendetCommentOutText_TextString_lp.TrimEnd
             End Get
         End Property
@@ -953,7 +945,7 @@ Public Module JF_ToolsFile
     'Funktion, die eine Datei von A nach B kopiert. Als Ergebnis gibt die Funktion zurück, ob die Datei kopiert wurde oder nicht. Nicht  betrachtet wird
     'der Exception-Status.
     Public Function FileCopySnyc(ByVal Source_DPNE_p As String, ByVal Target_DPNE_p As String, Optional ByVal ChkFileSize_p As Boolean = True, Optional ByVal ChkFileLastWriteTime_p As Boolean = True) As JF_Return_cls
-        Dim Return_lp As New JF_Return_cls
+        Dim Return_lp As New JF_Return_cls(False)
         Try
             Dim FileCopy As Boolean
             If System.IO.File.Exists(Target_DPNE_p) Then
@@ -969,7 +961,7 @@ Public Module JF_ToolsFile
                 If FileCopy = True And ChkFileLastWriteTime_p = True Then
                     FileCopy = (Source_lp.LastWriteTime = Target_lp.LastWriteTime)
                 End If
-                ' An unchanged target returns a fresh result with ResultBol left unset. Callers
+                ' An unchanged target returns a fresh result with ResultBol False. Callers
                 ' can use ResultBol to tell a copy from a skip.
                 If FileCopy = True Then Return Return_lp
                 System.IO.File.Copy(Source_DPNE_p, Target_DPNE_p, True)
