@@ -127,7 +127,7 @@ Public Class JF_ToolsList
         End Function
         ''' <summary>Return  Statment message like (8/100/92.3%) with postfix info and Brakets if = true</summary>
         Public Function StatMsg(Brakets_L_p As Char, PercentagesInfo_p As Boolean) As String
-            Dim Brakets_R_lp As Char
+            Dim Brakets_R_lp As String
 
             Select Case Brakets_L_p
                 Case "("c
@@ -141,12 +141,11 @@ Public Class JF_ToolsList
                 Case """"c
                     Brakets_R_lp = """"
                 Case Else
-                    Brakets_L_p = ""
                     Brakets_R_lp = ""
             End Select
 
 
-            Dim StatMsg_res As String = Brakets_L_p
+            Dim StatMsg_res As String = If(Brakets_R_lp = "", "", Brakets_L_p)
 
             StatMsg_res += I.ToString.PadLeft(NStrLength_lp) + "/"
             StatMsg_res += N.ToString.PadLeft(NStrLength_lp)
