@@ -291,7 +291,7 @@ Public Module JF_ToolsSql
         If SQLtoAdd_p Is Nothing Then SQLtoAdd_p = String.Empty
         Dim Filter_AddFilter_GenericSql_res As New StringBuilder
         If SQLtoAdd_p = "" Then
-            Return Filter_AddFilter_GenericSql_res
+            Return SQL_p
         Else
             If SQL_p.Length > 0 Then
                 Filter_AddFilter_GenericSql_res.Append(SQL_p).Append(" ").Append(SQLcondition_p).Append(" ")
