@@ -50,7 +50,7 @@ Public Class JF_Stopwatchs_cls
 
    Public Sub StartAll()
       For Each StopWatch In Me.StopWatchs_Objs
-         StopWatch.Start()
+         StopWatch.Start(False)
       Next
    End Sub
 

@@ -267,11 +267,11 @@ Public Class TimeScheduler_cls
 
             If ScheduleSegmentLastAnalysed.Contains("JOBSMAX=") Then
                ' An unparsable JOBSMAX falls back to 1, and an unparsable REDO to 0.
-               Me.JobClientControl_Obj.JobExecuteMax = JF_Tools.CTypeTryDefault(Of Integer)(JF_ToolsString.StringFindNextWordBetweenWord(ScheduleSegmentLastAnalysed, "JOBSMAX=", "", 1, 0, ""), 1)
+               Me.JobClientControl_Obj.JobExecuteMax = JF_Tools.CTypeTryDefault(Of Integer)(JF_ToolsString.StringFindNextWordBetweenWord(ScheduleSegmentLastAnalysed, "JOBSMAX=", " ", 1, 0, ""), 1)
             End If
 
             If ScheduleSegmentLastAnalysed.Contains("REDO=") Then
-               Me.JobClientControl_Obj.RedoIntervall = JF_Tools.CTypeTryDefault(Of Integer)(JF_ToolsString.StringFindNextWordBetweenWord(ScheduleSegmentLastAnalysed, "REDO=", "", 1, 0, ""), 0)
+               Me.JobClientControl_Obj.RedoIntervall = JF_Tools.CTypeTryDefault(Of Integer)(JF_ToolsString.StringFindNextWordBetweenWord(ScheduleSegmentLastAnalysed, "REDO=", " ", 1, 0, ""), 0)
             End If
 
             Dim TS_StringSegment_SingleItem_strArray As String() = ScheduleSegmentLastAnalysed.Trim.Split({";", " "}, StringSplitOptions.RemoveEmptyEntries)
