@@ -475,7 +475,7 @@ Public MustInherit Class PropertyChangedNotifyingBase
   ''' <summary>
   ''' To be called by a <see cref="PropertyInfo"/> Setter, this method sets the passed Value <c><paramref name="newValue"/></c> as the Current Value of the Property which has the name <c><paramref name="propertyName"/></c>, specified or implied.
   ''' <para>If the Property was never set before, its <see cref="DefaultValueAttribute.Value"/>, if any, is taken as the Old Value.</para>
-  ''' <para>The change events are raised when the stored Value differs from the Old Value.</para>
+  ''' <para>The change events are raised when the stored Value differs from the Old Value, or when <paramref name="forcePropertyChangedEvent"/> is True.</para>
   ''' </summary>
   ''' <remarks>This method conforms to the <seealso cref="PropertyValueSet"/> Event.</remarks>
   Protected Sub SetValue(newValue As Object, Optional forcePropertyChangedEvent As Boolean = False, <CallerMemberName> Optional propertyName As String = "")
@@ -498,7 +498,7 @@ Public MustInherit Class PropertyChangedNotifyingBase
 
       'Raise the Value changed event if a) explicitly requested, or b) the value changed.. 
       If Not Object.Equals(oldValue, newValue) Or forcePropertyChangedEvent Then
-        Me.OnPropertyValueChanged(propertyName, oldValue, newValue)
+        Me.OnPropertyValueChanged(propertyName, oldValue, newValue, forcePropertyChangedEvent)
       End If
     End If
   End Sub

@@ -181,7 +181,8 @@ Public Class FileTests
 
         Dim sourceFile = Path.Combine(source, "a.txt"), targetFile = Path.Combine(target, "a.txt")
         IO.File.WriteAllText(targetFile, "A.TXT")
-        IO.File.SetLastWriteTime(targetFile, IO.File.GetLastWriteTime(sourceFile))
+        IO.File.SetLastWriteTime(sourceFile, #1/2/2020 3:04:05 AM#)
+        IO.File.SetLastWriteTime(targetFile, #1/2/2020 3:04:05 AM#)
         Assert.False(JF_ToolsFile.FileCopySnyc(sourceFile, targetFile).ResultBol)
         Assert.Equal("A.TXT", IO.File.ReadAllText(targetFile))
 
