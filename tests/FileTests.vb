@@ -7,7 +7,8 @@ Public Class FileTests
         Return String.Join(Path.DirectorySeparatorChar, parts)
     End Function
 
-    Private Shared Function NewFolder() As String
+    ''' <summary>A new empty folder under the temp path.</summary>
+    Friend Shared Function NewFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
 

@@ -163,7 +163,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub PdfHelp_OnAControlShowsItsDocumentAtItsSearchTextInAdobeReader()
-        Dim docs = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim docs = FileTests.NewFolder()
         File.WriteAllText(Path.Combine(docs, "Manual.pdf"), "")
         Dim log = Path.Combine(docs, "acrord32.log")
         Dim stubs = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs"))
@@ -198,7 +198,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub PdfHelp_TakesValuesFromParentsAndTheProviderAndReportsAMissingFile()
-        Dim docs = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim docs = FileTests.NewFolder()
         File.WriteAllText(Path.Combine(docs, "Manual.pdf"), "")
         File.WriteAllText(Path.Combine(docs, "Guide.pdf"), "")
         Dim form As New Form, panel As New Panel, save As New HelpButton, clear As New HelpButton, about As New HelpButton, missing As New HelpButton, other As New HelpButton

@@ -35,7 +35,7 @@ Public Class ProcessMonitoringTests
         cpu.Cores = 1
         Assert.Equal(1, cpu.Cores)
 
-        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim folder = FileTests.NewFolder()
         Dim details = settings.TerminationTriggerRules.FileMonitoring.ContainingText
         details.TriggerData = {"ERROR"}
         details.SetPathWithFileMask(Path.Combine(folder, "*.log"))
