@@ -134,7 +134,7 @@ Public Class JF_Stopwatchs_cls
       ResultStr = JF_ToolsString.StringFormatForOutput.ObjectText("Perf Results from", $"{Title}", PrintInfoCol1With_p)
       If Me.ProcessCurTitleDetails <> "" Then
          ResultStr = ResultStr & vbCrLf &
-            JF_ToolsString.StringFormatForOutput.ObjectText("addtitional info", $"{Me.ProcessCurTitleDetails.Replace(vbCrLf, vbCrLf & StrDup(PrintInfoCol1With_p, " "c))}", 34)
+            JF_ToolsString.StringFormatForOutput.ObjectText("addtitional info", $"{Me.ProcessCurTitleDetails.Replace(vbCrLf, vbCrLf & StrDup(PrintInfoCol1With_p, " "c))}", PrintInfoCol1With_p)
       End If
       ResultStr = ResultStr & vbCrLf &
          JF_ToolsString.StringFormatForOutput.ObjectText("Start time:", TimeGetForPrint(Me.StartTime), PrintInfoCol1With_p)

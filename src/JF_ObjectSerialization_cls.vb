@@ -94,8 +94,8 @@ Public Class JF_ObjectSerialization_cls
       Dim orgTextStr As String = orgFileStream_p.ReadToEnd
       orgTextStr = orgTextStr.Replace(ChrW(1), " "c)
 
-      For I = 0 To 20
-         orgTextStr = orgTextStr.Replace("&#x" & I.ToString & ";", " ")
+      For I = 0 To &H20
+         orgTextStr = orgTextStr.Replace("&#x" & Hex(I) & ";", " ")
       Next
 
       StremWButMem.Write(orgTextStr)
@@ -136,7 +136,9 @@ Public Class JF_ObjectSerialization_cls
    Public Function toStringConvert(ObjectToSerialize As Object, encoding As Text.Encoding) As String
       Dim writer As New XmlSerializer(ObjectToSerialize.GetType)
       Dim memStream_p As New MemoryStream
-      writer.Serialize(memStream_p, ObjectToSerialize)
+      Dim StreamW As New StreamWriter(memStream_p, encoding)
+      writer.Serialize(StreamW, ObjectToSerialize)
+      StreamW.Flush()
 
       Dim outputStr As New StreamReader(memStream_p, encoding)
       ' Serialize leaves the position at the end; without this ReadToEnd returns an empty string.

@@ -96,7 +96,7 @@ Public Class JF_Time_cls
 
 
     Public Shared Function DurationTimeResultToMinMilliseconds(StartDate As Date, EndDate As Date, PadLeft_with As Integer) As String
-        Return DurationOfTimeSpann_toStr(EndDate.Subtract(StartDate), PadLeft_with_p:=3, ResultPrintFormat_p:="0.00" _
+        Return DurationOfTimeSpann_toStr(EndDate.Subtract(StartDate), PadLeft_with_p:=PadLeft_with, ResultPrintFormat_p:="0.00" _
                                          , UnitCharLeft:="(", UnitCharRight:=")")
     End Function
 

@@ -274,10 +274,8 @@ Public Module JF_ToolsFile
             End Set
         End Property
         Public Sub csvLine_ObjAdd(ByVal csvLine_Obj_p As JF_ToolsFile.csv_cls.csvLine_cls)
-            ' This adds to ListOfString directly, not through ListOfString_AddString. The cached
-            ' text views are therefore not reset, and the line is joined with its own csvSeperator
-            ' rather than csv_SplitChar.
-            Me.ListOfString.Add(csvLine_Obj_p.csvRowCellsAsString)
+            ' The line is joined with its own csvSeperator rather than csv_SplitChar.
+            Me.ListOfString_AddString(csvLine_Obj_p.csvRowCellsAsString)
         End Sub
         Public Property csv_SplitChar As Char = CChar(";")
         Public Property csv_SplitString As String() = Nothing
@@ -696,7 +694,7 @@ Public Module JF_ToolsFile
             End If
             If DateTimeFormat_enum_p >= DateTimeFormat_enum.Format_YYMMDDHMS Then
                 '--------------S-----------------------------S
-                DateTimeFormat_p &= "s" & DateTime_p.Second.ToString.PadLeft(2, CChar("0")) & "s"
+                DateTimeFormat_p &= DateTime_p.Second.ToString.PadLeft(2, CChar("0")) & "s"
             End If
         End If
         Return DateTimeFormat_p
@@ -930,10 +928,9 @@ Public Module JF_ToolsFile
                         Return_lp = FileCopySnyc(infos.FullName, DestinationFileOrDirName_t, ChkFileSize_p, ChkFileLastWriteTime_p)
                     End If
                 Else
-                    ' Subfolders are always copied with both size and time checks on, whatever the
-                    ' caller passed. The result of the recursive call is not used, so its errors
-                    ' do not reach the caller.
-                    DirCopyUpdate(infos.FullName, DestinationFileOrDirName_t, IncludeFilesRegex_p, ExcludeFilesOrDirsRegex_p, True, True)
+                    ' The result of the recursive call is not used, so its errors do not reach the
+                    ' caller.
+                    DirCopyUpdate(infos.FullName, DestinationFileOrDirName_t, IncludeFilesRegex_p, ExcludeFilesOrDirsRegex_p, ChkFileSize_p, ChkFileLastWriteTime_p)
                 End If
             Next
         Catch ex As Exception

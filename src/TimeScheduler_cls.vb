@@ -54,7 +54,7 @@ Public Class TimeScheduler_cls
    Public Sub ResetToDefaultValues()   ' reset every parameter for the next round
       ResultIsDatePoint = False
       ResultIsTimeSpan = False
-      ResultIsDatePoint = False
+      ResultIsTimePoint = False
       ResultIsDateDependent = False
       ResultScheduldeDateTimeIsValid = False
       ResultSchedulerTimePoint = #1/1/1900#
@@ -511,7 +511,7 @@ Public Class TimeScheduler_cls
 
    End Function
    Function DateTimeCheckIf_Run(TimePoint_Comp_p As Date, StartLast_p As Date, TimePoint_Left_p As Date, TimePoint_Right_p As Date, ResultWeekDayOk_p As Boolean, ScheduleIsDateSpan_P As Boolean, ScheduleDatumsDay1Left_p As Date, ScheduleDatumsDay2Right_p As Date) As Boolean
-      ResultIsDatePoint = True
+      ResultIsTimePoint = True
       ResultIsTimeSpan = False
 
       ' The date range is widened to first day plus left time through last day plus right time

@@ -83,7 +83,9 @@ Public Class FileTests
 
         Dim line As New JF_ToolsFile.csv_cls.csvLine_cls("|"c)
         line.csvRowCell.AddRange({"p", "q"})
+        Assert.DoesNotContain("p|q", byString.ToString)
         byString.csvLine_ObjAdd(line)
+        Assert.EndsWith("p|q", byString.ToString.TrimEnd)
         Assert.Equal("p|q", byString.ListOfString.Last)
     End Sub
 
@@ -179,6 +181,9 @@ Public Class FileTests
         Dim onlyText = NewFolder()
         JF_ToolsFile.DirCopyUpdate(source, onlyText, "\.txt$")
         Assert.Equal({"a.txt"}, Directory.GetFiles(onlyText).Select(Function(f) Path.GetFileName(f)))
+        IO.File.WriteAllText(Path.Combine(source, "sub", "c.txt"), "changed")
+        JF_ToolsFile.DirCopyUpdate(source, target, ExcludeFilesOrDirsRegex_p:="^skip$", ChkFileSize_p:=False, ChkFileLastWriteTime_p:=False)
+        Assert.Equal(PathOf("sub", "c.txt"), IO.File.ReadAllText(Path.Combine(target, "sub", "c.txt")))
 
         Dim sourceFile = Path.Combine(source, "a.txt"), targetFile = Path.Combine(target, "a.txt")
         IO.File.WriteAllText(targetFile, "A.TXT")

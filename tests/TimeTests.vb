@@ -40,7 +40,7 @@ Public Class TimeTests
         Assert.Equal("261215_08h05m", JF_ToolsFile.DateTimeForFileExtend(d))
         Assert.Equal("261215", JF_ToolsFile.DateTimeForFileExtend(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYMMDD))
         Assert.Equal("261215_08h", JF_ToolsFile.DateTimeForFileExtend(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYMMDDH))
-        Assert.Equal("261215_08h05ms09s", JF_ToolsFile.DateTimeForFileExtend(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYMMDDHMS))
+        Assert.Equal("261215_08h05m09s", JF_ToolsFile.DateTimeForFileExtend(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYMMDDHMS))
         Assert.Equal("2026-12-15_08h05m09s", JF_ToolsFile.DateTimeForFileExtend(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYYY_MM_DD_H_M_S))
         Assert.Equal("2026-12-15", JF_ToolsFile.DateTimeForFileExtend(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYYY_MM_DD))
         Assert.Equal(Today.ToString("yyyy-MM-dd"), JF_ToolsFile.DateTimeForFileExtend(JF_ToolsFile.JF_DateReset, JF_ToolsFile.DateTimeFormat_enum.Format_YYYY_MM_DD))
@@ -61,7 +61,7 @@ Public Class TimeTests
         Assert.Equal("60.00(sec)", JF_Time_cls.DurationOfTimeSpann_toStr(TimeSpan.FromSeconds(60)))
         Assert.Equal("500.00[msec]", JF_Time_cls.DurationOfTimeSpann_toStr(TimeSpan.FromMilliseconds(500), 3, "0.00", "[", "]"))
         Assert.Equal("5000(ticks)", JF_Time_cls.DurationOfTimeSpann_toStr(TimeSpan.FromTicks(5000)))
-        Assert.Equal("2.50(sec)", JF_Time_cls.DurationTimeResultToMinMilliseconds(d, d.AddSeconds(2.5), 0))
+        Assert.Equal("  2.50(sec)", JF_Time_cls.DurationTimeResultToMinMilliseconds(d, d.AddSeconds(2.5), 6))
 
         Dim done As Double, ok As Boolean
         Assert.Equal("[ 25/of:100(25.0 %)] Start Time:[12/15/2026 08:00] etim.End:[~12/15/2026 08:40] etim.duration:[~  40.0(min)]",
@@ -133,6 +133,7 @@ Public Class TimeTests
                           "addtitional info................: run 1" & vbCrLf & New String(" "c, 34) & "host A" & vbCrLf &
                           "Start time:.....................: !!-- not set --!!", report)
         Assert.DoesNotContain("Idle", report)
+        Assert.Contains(vbCrLf & "addtitional info..: run 1" & vbCrLf & New String(" "c, 20) & "host A" & vbCrLf & "Start time:.......: ", watches.ResultsPrint(0, 20))
         Assert.Contains(vbCrLf & "Idle............................: [   0.0000(sec) =  0.00 %]", watches.ToString)
 
         a.Start()
@@ -206,6 +207,7 @@ Public Class TimeTests
         Assert.True(judge(#12/15/2026 2:00:00 PM#))
         Assert.Equal(1, scheduler.JobClientControl_Obj.JobExecuteMax)
         Assert.Equal(#12/15/2026 1:00:00 PM#, scheduler.ResultSchedulerTimePoint)
+        Assert.Contains("- Has:TimePoint.................: True", scheduler.ToString)
 
         Assert.True(judge(#12/24/2026 6:05:00 PM#))
         Assert.Equal(#12/24/2026 6:00:00 PM#, scheduler.ResultSchedulerTimePoint)

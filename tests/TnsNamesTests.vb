@@ -18,7 +18,6 @@ Public Class TnsNamesTests
             "TEST=",
             " (DESCRIPTION=(ADDRESS=(HOST=t))(CONNECT_DATA=(SID=T)))"))
         Dim tns As New TnsNamesOra_cls(file)
-        IO.File.Delete(file)
 
         Assert.Equal(2, tns.TnsItems.Count)
         Dim orcl = tns.TnsItem("orcl")
@@ -29,6 +28,12 @@ Public Class TnsNamesTests
         Dim copy As New TnsItem_cls
         Assert.False(tns.TnsItemCopy("missing", copy))
         Assert.Equal("TnsName:[missing] ParseOk:[False] Connection:[]", copy.ToString)
+
+        IO.File.WriteAllText(file, "OTHER =" & vbCrLf & "(DESCRIPTION=(ADDRESS=(HOST=o))")
+        tns.tnsNames_Ora_DPNE = file
+        IO.File.Delete(file)
+        Assert.Equal({"OTHER"}, tns.TnsItems.Select(Function(item) item.TnsName))
+        Assert.False(tns.TnsItems(0).TnsItemParseOK)
     End Sub
 
 End Class

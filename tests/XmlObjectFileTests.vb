@@ -40,6 +40,9 @@ Public Class XmlObjectFileTests
         Assert.Equal("a b", read.Customer)
         Assert.Equal(3, serializer.ReadFromXML_DPNE(Of Order)(file, TimeSpan.FromSeconds(1)).Id)
 
+        serializer.WriteToXML_DPNE(New Order With {.Customer = "a" & ChrW(11) & "b" & ChrW(&H1F) & "c" & vbTab & "d" & vbLf & "e"}, file)
+        Assert.Equal("a b c" & vbTab & "d" & vbLf & "e", serializer.ReadFromXML_DPNE(Of Order)(file).Customer)
+
         IO.File.WriteAllText(file, "not xml")
         Assert.Null(serializer.ReadFromXML_DPNE(Of Order)(file))
         Assert.True(serializer.ReturnValues.ExUp)
@@ -50,7 +53,9 @@ Public Class XmlObjectFileTests
         serializer.WriteToXML_DPNE(New Order, Path.Combine(file, "none", "x.xml"), TimeSpan.FromMilliseconds(50))
         Assert.True(serializer.ReturnValues.ExUp)
         Assert.StartsWith("writing XML_File:", serializer.ReturnValues.ExMsg)
-        Assert.Contains("<Id>7</Id>", serializer.toStringConvert(New Order With {.Id = 7}))
+        Dim text = serializer.toStringConvert(New Order With {.Id = 7, .Customer = "Jürgen Müßig"})
+        Assert.Contains("<Id>7</Id>", text)
+        Assert.Contains("<Customer>Jürgen Müßig</Customer>", text)
     End Sub
 
 End Class

@@ -151,7 +151,7 @@ Namespace JF_Ora
 
 
             Dim TnsItemIndex As Integer = -1
-
+            TnsItems.Clear()
             tnsNames_Ora_JF_FileProcessing_Obj.FileReadAllText()
             With tnsNames_Ora_JF_FileProcessing_Obj
                 For Each line As String In .ListOfString_LinesWithOutEmpty_TextLines
