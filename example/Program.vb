@@ -18,7 +18,7 @@ Public Class ExampleForm
 
     Private ReadOnly Note As New TextBox With {.Name = "Note", .Location = New Point(12, 12), .Width = 260}
     Private ReadOnly Export As New Button With {.Name = "Export", .Text = "Export", .Location = New Point(12, 44)}
-    Private ReadOnly Help As New PdfHelpProvider With {.DocumentationRootPath = "example/docs", .PdfDocument = "Manual"}
+    Private ReadOnly Help As New PdfHelpProvider With {.DocumentationRootPath = "docs", .PdfDocument = "Manual"}
     Private ReadOnly GuiTools As New JF_GUIfrmTools("VALSALOR.Tools Example", "Example", "")
 
     Public Sub New()

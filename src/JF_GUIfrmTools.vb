@@ -297,6 +297,10 @@ Public Class JF_GUIfrmTools
         Try
             Select Case doLoadOrSave
                 Case LoadOrSave_Action.UserDefaultLoad
+                    ' A missing or unreadable date keeps the picker's current value.
+                    If MyApplSoftwareRegKey.GetValue(CtrName_lv) IsNot Nothing Then
+                        DateTimePicker_In.Value = JF_Tools.CTypeTryDefault(Of Date)(MyApplSoftwareRegKey.GetValue(CtrName_lv), DateTimePicker_In.Value)
+                    End If
                     ' Option Compare Text makes this comparison case-insensitive, so "true" also
                     ' counts. A missing entry unchecks the picker.
                     If Not MyApplSoftwareRegKey.GetValue(CtrCheckedName_lv) Is Nothing AndAlso
@@ -391,8 +395,13 @@ Public Class JF_GUIfrmTools
     Public Sub ControlOrg_Width(LoadOrSave_Action_p As LoadOrSave_Action, Control_p As Control,
                                 Optional ByVal Control_NameExtend_p As String = "")
 
-        ' The key is built from the control name only, for example "Grid_Control_Width".
+        ' The key is "[name]_[extension]_Control_Width", in the same order as the height key.
         Dim CtrName_lv As String = Control_p.Name.ToString
+
+        If Control_NameExtend_p <> "" Then
+            'Name des Controls mit zusätzlichen Namen erweitern um eindeutigen Control-Namen zu erhalten
+            CtrName_lv = CtrName_lv & "_" & Control_NameExtend_p
+        End If
 
         'Eindeutig machen, damit überhaupt und eindeutig gesetzt werden kann
         CtrName_lv = CtrName_lv & "_Control_Width"

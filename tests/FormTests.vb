@@ -66,7 +66,7 @@ Public Class FormTests
         Dim tools As New JF_GUIfrmTools(title, "T", "Station1")
         Dim form As New Form With {.Name = "MainForm", .StartPosition = FormStartPosition.Manual, .Left = 50, .Top = 60, .Width = 400, .Height = 300}
         Dim remark As New TextBox With {.Name = "Remark", .Text = "first note"}
-        Dim picker As New DateTimePicker With {.Name = "Since", .ShowCheckBox = True, .Checked = True}
+        Dim picker As New DateTimePicker With {.Name = "Since", .ShowCheckBox = True, .Value = New Date(2024, 3, 5), .Checked = True}
         Dim menuItem As New ToolStripMenuItem With {.Name = "ShowAll", .Checked = True}
         form.Controls.AddRange({remark, picker})
         Try
@@ -77,6 +77,7 @@ Public Class FormTests
 
             form.SetBounds(0, 0, 200, 150)
             remark.Text = ""
+            picker.Value = New Date(2020, 1, 1)
             picker.Checked = False
             menuItem.Checked = False
             tools.ControlOrg_WidthHeight_XYPos(JF_GUIfrmTools.LoadOrSave_Action.UserDefaultLoad, form)
@@ -86,6 +87,7 @@ Public Class FormTests
 
             Assert.Equal(New Drawing.Rectangle(50, 60, 400, 300), form.Bounds)
             Assert.Equal("first note", remark.Text)
+            Assert.Equal(New Date(2024, 3, 5), picker.Value)
             Assert.True(picker.Checked)
             Assert.True(menuItem.Checked)
         Finally
@@ -101,6 +103,10 @@ Public Class FormTests
         Try
             tools.ControlOrg_WidthHeight(JF_GUIfrmTools.LoadOrSave_Action.UserDefaultLoad, form)
             Assert.Equal(New Drawing.Size(300, 200), form.Size)
+            tools.ControlOrg_WidthHeight(JF_GUIfrmTools.LoadOrSave_Action.UserDefaultSave, form, "Left")
+            tools.ControlOrg_WidthHeight(JF_GUIfrmTools.LoadOrSave_Action.UserDefaultSave, New Panel With {.Name = "Wide", .Width = 250}, "Right")
+            tools.ControlOrg_WidthHeight(JF_GUIfrmTools.LoadOrSave_Action.UserDefaultLoad, form, "Left")
+            Assert.Equal(300, form.Width)
 
             form.Left = Screen.AllScreens.Sum(Function(s) s.WorkingArea.Width) - 50
             form.Top = Screen.AllScreens.Min(Function(s) s.WorkingArea.Height) - 50
@@ -226,9 +232,19 @@ Public Class FormTests
                                 Return MsgBoxResult.Ok
                             End Function, "OK").Text)
 
+        provider.SearchString = "Begin"
+        about.PressF1()
+        Assert.Equal("Manual.pdf|Begin", presenter.Shown.Last())
+        provider.PdfDocument = Nothing
+        Assert.Equal("Hilfedatei [" & Path.Combine(docs, ".pdf") & "] nicht gefunden.",
+                     Dialog(Function()
+                                about.PressF1()
+                                Return MsgBoxResult.Ok
+                            End Function, "OK").Text)
+
         provider.Dispose()
         save.PressF1()
-        Assert.Equal(3, presenter.Shown.Count)
+        Assert.Equal(4, presenter.Shown.Count)
         Directory.Delete(docs, True)
     End Sub
 

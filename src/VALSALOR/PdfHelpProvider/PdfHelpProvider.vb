@@ -230,7 +230,10 @@ Namespace Global.VALSALOR.PdfHelpProvider
 		''' </summary>
 		Private Function GetRecursivePropertiesOf(ByVal control As Control) As Properties
 			Dim retVal As Properties = Nothing
-			If Not propertiesStore.TryGetValue(control, retVal) Then
+			If propertiesStore.TryGetValue(control, retVal) Then
+				' A copy, so the inherited values below never overwrite the control's own ones.
+				retVal = New Properties() With {.PdfDocument = retVal.PdfDocument, .SearchString = retVal.SearchString}
+			Else
 				' An unregistered control gets a temporary object, and nothing is added to the
 				' store.
 				retVal = New Properties()
@@ -265,7 +268,8 @@ Namespace Global.VALSALOR.PdfHelpProvider
 
 		Private Sub ShowHelpForControl(ByVal control As Control)
 			Dim controlProperties As Properties = GetRecursivePropertiesOf(control)
-			Dim pdfFileName As String = controlProperties.PdfDocument
+			' No document anywhere gives an empty name, which ends in the "not found" message.
+			Dim pdfFileName As String = If(controlProperties.PdfDocument, String.Empty)
 			Dim searchText As String = controlProperties.SearchString
 
 			' Adds the extension case-insensitively: "Manual" becomes "Manual.pdf", while
@@ -273,9 +277,12 @@ Namespace Global.VALSALOR.PdfHelpProvider
 			If Not pdfFileName.ToLower().EndsWith(".pdf") Then pdfFileName = pdfFileName & ".pdf"
 
 			Dim rootPath As String = Me.DocumentationRootPath
-			' An empty root falls back to the folder of the entry assembly.
+			' An empty root falls back to the folder of the entry assembly, and a relative one is
+			' taken from there.
 			If rootPath Is Nothing OrElse rootPath = String.Empty Then
 				rootPath = System.IO.Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly.Location)
+			ElseIf Not System.IO.Path.IsPathRooted(rootPath) Then
+				rootPath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly.Location), rootPath)
 			End If
 			Dim PdfPathAndFileName = pdfFileName
 			' A name that exists as given (absolute, or relative to the current directory) is used
@@ -299,10 +306,12 @@ Namespace Global.VALSALOR.PdfHelpProvider
 		''' </summary>
 		Protected Overrides Sub Dispose(disposing As Boolean)
 			' In design mode EndInit attached no handlers, so there is nothing to remove.
-			If Me.DesignMode Then Exit Sub
-			For Each control In propertiesStore.Keys
-				RemoveHandler control.HelpRequested, AddressOf ControlHelpRequestedHandler
-			Next
+			If Not Me.DesignMode Then
+				For Each control In propertiesStore.Keys
+					RemoveHandler control.HelpRequested, AddressOf ControlHelpRequestedHandler
+				Next
+			End If
+			MyBase.Dispose(disposing)
 		End Sub
 #End Region
 
