@@ -151,7 +151,7 @@ Public Module JF_ToolsSql
                 End If
             Else 'If containsWildcards Then
                 If convertAsNeeded Then
-                    SQL_sb.Replace(escapeCharacter & "*", "*").Replace(escapeCharacter & "?", "?").Replace(escapeCharacter & "[", "[")
+                    SQL_sb.Replace(escapeCharacter & "*", "*").Replace(escapeCharacter & "?", "?").Replace(escapeCharacter & "%", "%").Replace(escapeCharacter & "_", "_").Replace(escapeCharacter & "[", "[").Replace(escapeCharacter & escapeCharacter, escapeCharacter)
                 End If
             End If
         ElseIf convertAsNeeded AndAlso SQL_String.Contains(escapeCharacter) Then
@@ -358,7 +358,8 @@ Public Module JF_ToolsSql
 
         If WhereSelect_Values_p Is Nothing Then WhereSelect_Values_p = String.Empty
 
-        WhereSelect_Values_p = JF_ToolsSql.Sql_SelectValueFormat(WhereSelect_Values_p).Replace(ControlChars.CrLf, ";").Replace(ControlChars.Tab, "")
+        ' IN values get their quotes doubled in Filter_AddFilter_GenericSqlGen, the others here.
+        WhereSelect_Values_p = If(SQLcondition_p.ToUpper().StartsWith("IN"), WhereSelect_Values_p, JF_ToolsSql.Sql_SelectValueFormat(WhereSelect_Values_p)).Replace(ControlChars.CrLf, ";").Replace(ControlChars.Tab, "")
 
         Dim Filter_AddFilter_XXXsql_Gen_Values As String() = StringSplitAtNotSeparator(WhereSelect_Values_p)
         Dim Values_levati, Values_notlevati As String

@@ -198,7 +198,7 @@ Public Module JF_ToolsString
     Function StringFindNextWordBetweenWord(ByVal str_p As String, ByVal strWordL_p As String, Optional ByVal strWordR_p As String = "", Optional ByVal lngIStart_p As Integer = 1, Optional lngNMax_p As Integer = Nothing, Optional strDefault_p As String = "") As String
         'ACHTUNG!: Case Insensitiv!!
         If strWordR_p = "" Then strWordR_p = strWordL_p
-        Dim lngIStart = InStr(str_p, strWordL_p, CompareMethod.Text)
+        Dim lngIStart = InStr(lngIStart_p, str_p, strWordL_p, CompareMethod.Text)
         Dim lngIEnde As Integer
         If lngIStart > 0 Then
             lngIStart = lngIStart + Len(strWordL_p)
@@ -292,7 +292,8 @@ Public Module JF_ToolsString
         Return strResult
     End Function
     ''' <summary>
-    ''' Asc codes below 32 (tab, CR, LF) and above 126 (accented letters) become ReplaceChar_p.
+    ''' Character codes below 32 (tab, CR, LF) and above 126 (accented letters, other scripts)
+    ''' become ReplaceChar_p.
     ''' </summary>
     Function StringRemoveSpecialChars(ByVal [String_p] As String, Optional ByVal ReplaceChar_p As Char = "_"c) As String
 
@@ -300,7 +301,7 @@ Public Module JF_ToolsString
         Dim s As New StringBuilder
         If String.IsNullOrEmpty([String_p]) Then Return ""
         For Each ch As Char In [String_p]
-            Dim i As Integer = Asc(ch)
+            Dim i As Integer = AscW(ch)
             If (i >= 32 And i <= 126) Then
                 s.Append(ch)
             Else
@@ -554,18 +555,19 @@ Public Module JF_ToolsString
         End While
         Return lngResultAnzahl
     End Function
-    Function StringTestifStringIsLongNumber(ByVal instrTest As VariantType) As Boolean
+    Function StringTestifStringIsLongNumber(ByVal instrTest As String) As Boolean
         Return IsNumeric(instrTest)
     End Function
     ''' <summary>
     ''' Each pass removes left marker, content and right marker. The loop stops once the text
-    ''' between the markers is empty.
+    ''' between the markers is empty, or when a left marker without a right one is left.
     ''' </summary>
     Public Function StringRemoveAllWordsBetweenWords(ByVal strIn As String, ByVal strLeft As String, ByVal strRight As String, Optional ByVal bolOnlyFirst As Boolean = False) As String
         Dim strResult As String = strIn
         While Not Len(StringFindNextWordBetweenWord(strResult, strLeft, strRight)) = 0
+            Dim strBefore As String = strResult
             strResult = StringReplaceAllStringParst(strResult, strLeft & StringFindNextWordBetweenWord(strResult, strLeft, strRight) & strRight, "", bolOnlyFirst)
-            If bolOnlyFirst Then Exit While
+            If bolOnlyFirst OrElse strResult = strBefore Then Exit While
         End While
         Return strResult
     End Function
@@ -614,14 +616,14 @@ Public Module JF_ToolsString
         DoubleParseDecimalPart = doub_p - Fix(doub_p)
     End Function
     ''' <summary>
-    ''' Example (3.14159, 4, 2) gives "   3.14", and 3.0 gives "   3.00". Math.Round rounds exact
-    ''' midpoints to even: with 0 places 2.5 gives 2. Str always uses "." and a leading blank, so
-    ''' the decimals are taken after the ".".
+    ''' Example (3.14159, 4, 2) gives "   3.14", 3.0 gives "   3.00" and -0.5 gives "  -0.50".
+    ''' Math.Round rounds exact midpoints to even: with 0 places 2.5 gives 2. Str always uses "."
+    ''' and a leading blank, so the decimals are taken after the ".".
     ''' </summary>
     Function RealToStringLB(ByVal Real_p As Double, ByVal nStellenVorKomma_p As Integer, ByVal nStellenNachKomma_p As Integer)
         'Z.B. Datei/Uebersicht.vbs
         Dim x = Math.Round(Real_p, nStellenNachKomma_p)
-        Dim strL = CType(Fix(x), String)
+        Dim strL = If(x < 0 AndAlso Fix(x) = 0, "-0", CType(Fix(x), String))
         strL = Space(Math.Max(nStellenVorKomma_p - Len(strL), 0)) & strL
         Dim strR = StringFindNextWordBetweenChar(Str(x), ".", "", 1)
         strR = strR & StrDup(Math.Max(nStellenNachKomma_p - Len(strR), 0), "0")

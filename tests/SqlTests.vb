@@ -26,6 +26,11 @@ Public Class SqlTests
         JF_ToolsSql.Filter_AddFilter_GenericSql(sql, "Col", "IN", "")
         Assert.Equal("Col IN ('A','B')", sql.ToString)
 
+        sql.Clear()
+        JF_ToolsSql.Filter_AddFilter_GenericSql(sql, "Col", "IN", "O'Hara;O'B*")
+        JF_ToolsSql.Filter_AddFilter_GenericSql(sql, "Col", "LIKE", "O'H%")
+        Assert.Equal("(Col IN ('O''Hara') OR Col LIKE 'O''B%') AND Col LIKE 'O''H%'", sql.ToString)
+
         Assert.Equal("(Col LIKE 'A%' OR Col LIKE 'B_')", JF_ToolsSql.Filter_AddFilter_GenericSqlGen("Col", "IN", "A*;B?").ToString)
         Assert.Equal("Col LIKE 'a%'", JF_ToolsSql.Filter_AddFilter_GenericSqlGen("Col", "LIKE", "a%").ToString)
         Assert.Equal({"a", "b"}, JF_ToolsSql.StringSplitAtNotSeparator("a!No!b"))

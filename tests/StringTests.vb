@@ -42,6 +42,8 @@ Public Class StringTests
         Assert.Equal("-234,1231", JF_ToolsString.StringFilterNumBeginnL("abc -234,1231 ..--"))
         Assert.Equal("1.234", JF_ToolsString.StringFilterNumBeginnL("1.234,5"))
         Assert.Equal("none", JF_ToolsString.StringFilterNumBeginnL("abc", "none"))
+        Assert.True(JF_ToolsString.StringTestifStringIsLongNumber("123"))
+        Assert.False(JF_ToolsString.StringTestifStringIsLongNumber("abc"))
         Assert.Equal(2, JF_ToolsString.StringSubStringsInStringCound("aAaa", "aa"))
         Assert.Equal(0, JF_ToolsString.StringSubStringsInStringCound("abc", "x"))
 
@@ -101,6 +103,7 @@ Public Class StringTests
         Assert.Equal("   3.14", JF_ToolsString.RealToStringLB(3.14159, 4, 2))
         Assert.Equal("  3.00", JF_ToolsString.RealToStringLB(3.0, 3, 2))
         Assert.Equal("  2", JF_ToolsString.RealToStringLB(2.5, 3, 0))
+        Assert.Equal("  -0.50", JF_ToolsString.RealToStringLB(-0.5, 4, 2))
 
         Assert.Equal("a;b", JF_ToolsString.StringAddWithSepIfElementNotEmpty("a", "b"))
         Assert.Equal("b", JF_ToolsString.StringAddWithSepIfElementNotEmpty("", "b"))
@@ -126,6 +129,9 @@ Public Class StringTests
         Assert.Equal("a b", JF_ToolsString.StringRemoveDoubledBlank("a    b"))
         Assert.Equal("a_b__", JF_ToolsString.StringRemoveSpecialChars("a" & vbTab & "b" & vbLf & "é"))
         Assert.Equal("ac", JF_ToolsString.StringRemoveAllWordsBetweenWords("a<x>b</x>c<x>d</x>", "<x>", "</x>"))
+        Dim unclosed = Task.Run(Function() JF_ToolsString.StringRemoveAllWordsBetweenWords("a<x>b</x>c<x>d", "<x>", "</x>"))
+        Assert.True(unclosed.Wait(5000))
+        Assert.Equal("ac<x>d", unclosed.Result)
         Assert.Equal("a" & Environment.NewLine & "b", JF_ToolsString.TextTrimEnd("a  " & vbCrLf & "b" & vbTab))
         Assert.Equal("SELECT 1 ", JF_ToolsString.StringSqlRemoveSemicolon("SELECT 1; " & vbCrLf))
         Assert.Equal("a b", JF_ToolsString.StringTrimEndBlankCrLf("a b " & vbCrLf))
