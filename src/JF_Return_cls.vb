@@ -14,6 +14,8 @@ Imports NLog
 
     Public Property DurationStopWatch As JF_Stopwatch_cls
         Get
+            ' The stop watch is not serialized, so a deserialized result gets a new one here.
+            If DurationStopWatch_lp Is Nothing Then DurationStopWatch_lp = New JF_Stopwatch_cls("")
             Return DurationStopWatch_lp
         End Get
         Set(value As JF_Stopwatch_cls)
@@ -340,7 +342,7 @@ Imports NLog
     ''' <summary>
     ''' output of the whole structure in one line if needed for debug
     ''' </summary>
-    Public Function ToString() As String
+    Public Overrides Function ToString() As String
         ToString = Me.ResultMsgEvaluate
     End Function
 
@@ -406,6 +408,10 @@ Imports NLog
             .ReturnProcessId = Me.ReturnProcessId
             .ReturnString = Me.ReturnString
             .DurationStopWatch = Me.DurationStopWatch
+            .ResultHasWarning = Me.ResultHasWarning
+            .Name = Me.Name
+            .ResultMsgLast_lp = Me.ResultMsgLast_lp
+            .ResultMsgLastNotEmpty_lp = Me.ResultMsgLastNotEmpty_lp
         End With
         Return Temp_ret
     End Function
@@ -435,9 +441,13 @@ Imports NLog
         Me.ReturnString = ""
         Me.ReturnDataTable = Nothing
         Me.ReturnDataRow = Nothing
+        Me.ReturnDataSet = Nothing
         Me.ReturnBol = False
         Me.ReturnLong = 0
+        Me.ReturnProcessId = 0
         Me.ResultMsgClear()
+        ResultMsgLast_lp = ""
+        ResultMsgLastNotEmpty_lp = ""
         DurationStopWatch.Stop()
 
     End Sub

@@ -140,6 +140,11 @@ Public MustInherit Class PropertyChangedNotifyingBase
   ''' </summary>
   Private ReadOnly propertyValues As New Dictionary(Of String, Object)
 
+  ''' <summary>
+  ''' Holds the names of the Properties that <see cref="ResetPropertyToDefaultValue"/> is resetting right now.
+  ''' </summary>
+  Private ReadOnly propertiesBeingReset As New HashSet(Of String)
+
 #Region "Default Values"
   ''' <summary>
   ''' This (<c>"1900-01-01T00:00:00"</c>) can be used in a <see cref="DefaultValueAttribute"/> to specify a "relative" <see cref="System.DateTime">Date</see> Default Value of 'Today', see implementation of <see cref="GetDefaultValueFromPropertyAttribute"/>.
@@ -387,7 +392,7 @@ Public MustInherit Class PropertyChangedNotifyingBase
         Return typedValue
       Else
         Try
-          Return CType(Convert.ChangeType(typedValue, typeOfTValue), TValue)
+          Return CType(Convert.ChangeType(getValueHolder, typeOfTValue), TValue)
         Catch ex As Exception
           ' Nothing here becomes default(TValue).
           Return Nothing
@@ -447,13 +452,18 @@ Public MustInherit Class PropertyChangedNotifyingBase
   ''' </summary>
   Public Sub ResetPropertyToDefaultValue(propertyName As String)
     Dim propertyDetails As PropertyDetails = Nothing
-    ' Unknown names are ignored without error.
-    If propertyDetailStore.TryGetValue(propertyName, propertyDetails) Then
-      Me.SetValue(propertyDetails.DefaultValue, forcePropertyChangedEvent:=True, propertyName:=propertyName)
-      ' Linked properties are reset after this one, recursively, and each raises its own events.
-      For Each otherPropertyName In propertyDetails.ResetAlsoPropertyNames
-        Me.ResetPropertyToDefaultValue(otherPropertyName)
-      Next
+    ' Unknown names are ignored without error, and so is a property already being reset, so
+    ' ResetAlso links that lead back to it end there.
+    If propertyDetailStore.TryGetValue(propertyName, propertyDetails) AndAlso propertiesBeingReset.Add(propertyName) Then
+      Try
+        Me.SetValue(propertyDetails.DefaultValue, forcePropertyChangedEvent:=True, propertyName:=propertyName)
+        ' Linked properties are reset after this one, recursively, and each raises its own events.
+        For Each otherPropertyName In propertyDetails.ResetAlsoPropertyNames
+          Me.ResetPropertyToDefaultValue(otherPropertyName)
+        Next
+      Finally
+        propertiesBeingReset.Remove(propertyName)
+      End Try
     End If
   End Sub
 

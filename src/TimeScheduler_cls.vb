@@ -25,8 +25,7 @@ Public Class TimeScheduler_cls
    ' Parameter-Result
    Public ResultTimeOk, ResultWeekDayOk, ResultDateOk As Boolean
    ''' <summary>
-   ''' ResetToDefaultValues does not clear these, so a DA range from an earlier segment or call
-   ''' stays in effect until another DA replaces it.
+   ''' ResetToDefaultValues clears these, so a DA range holds only for its own segment.
    ''' </summary>
    Public ScheduleDatumDay1Left As Date = #1/1/1900#
    Public ScheduleDatumDay2Right As Date = #1/1/1900#
@@ -61,6 +60,8 @@ Public Class TimeScheduler_cls
 
       TS_TimeL_DT = #1/1/1900#
       TS_TimeR_DT = #1/1/1900#
+      ScheduleDatumDay1Left = #1/1/1900#
+      ScheduleDatumDay2Right = #1/1/1900#
 
       ResultTimeOk = False
       ResultWeekDayOk = False
@@ -119,8 +120,11 @@ Public Class TimeScheduler_cls
                      Select Case Par.ToUpper
                         Case "TS"
                            Dim TimeSpan_strArray() As String = Value.Split({"-"}, StringSplitOptions.RemoveEmptyEntries)
-                           DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(0), #1/1/1900#))
-                           DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(1), #1/1/1900#))
+                           ' As in ScheduleString_Valid_by_Time, only a TS with both ends counts.
+                           If TimeSpan_strArray.GetUpperBound(0) = 1 Then
+                              DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(0), #1/1/1900#))
+                              DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(1), #1/1/1900#))
+                           End If
                         Case "TP"
                            DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(Value, #1/1/1900#))
                         Case "DA"
@@ -225,14 +229,15 @@ Public Class TimeScheduler_cls
       Me.DateTimeCompare_p = TimePointCompare_p   ' this value is used out side of this function for time schedule analyse
       Me.PLastStart_DateTime = LastStart_DateTime_p
 
-      ' An empty schedule always allows the job and leaves the result flags untouched.
+      ' An empty schedule always allows the job, with the result flags at their defaults.
       If ScheduleString_p.Trim = "" Then
+         ResetToDefaultValues()
          Return True
       End If
 
-      ' Line breaks and double blanks are dropped and "] [" is joined, so the brackets alone
-      ' delimit segments.
-      ScheduleString_strArray = ScheduleString_p.Replace(vbNewLine, "").Replace("  ", "").Replace("] [", "][").Trim.Split({"[", "]"}, System.StringSplitOptions.RemoveEmptyEntries)
+      ' Line breaks and double blanks become single blanks and "] [" is joined, so the brackets
+      ' alone delimit segments and the blanks still separate items.
+      ScheduleString_strArray = ScheduleString_p.Replace(vbNewLine, " ").Replace("  ", " ").Replace("] [", "][").Trim.Split({"[", "]"}, System.StringSplitOptions.RemoveEmptyEntries)
       ' Segments containing REBOOT are moved to the front so that a reboot window is checked
       ' before the loop stops at the first valid segment. The others keep their order, and several
       ' REBOOT segments end up in reverse order: [A][R1][B][R2] becomes [R2][R1][A][B].
@@ -361,6 +366,10 @@ Public Class TimeScheduler_cls
                               ' CalcRedo writes back into the TS_TimeL_DT and TS_TimeR_DT
                               ' properties through ByRef.
                               If ResultTimeOk = True Then         ' nur wenn die Zeitspanne OK ist, führt es zu ergebnis
+                                 ' The time-only bounds are placed on the compare date, so the
+                                 ' redo slots count from the left time of that day.
+                                 TS_TimeL_DT = DateTimeCompare_p.Date.Add(TS_TimeL_DT.TimeOfDay)
+                                 TS_TimeR_DT = DateTimeCompare_p.Date.Add(TS_TimeR_DT.TimeOfDay)
                                  CalcRedo(DateTimeCompare_p, TS_TimeL_DT, TS_TimeR_DT)
 
                                  ' With a redo interval active, a time inside TS is valid only

@@ -12,7 +12,7 @@ Public Class ProcessMonitoringTests
         Dim cpu = MinMaxAverage.FromValues({2.0, 4.0, 9.0})
         Assert.Equal({2.0, 9.0, 5.0}, {cpu.Min, cpu.Max, cpu.Average})
 
-        Dim results As New ProcessMonitoringResults(ProcessEndType.Killed, 3, "runtime limit", #12/15/2026 8:00:00 AM#, #12/15/2026 9:30:00 AM#, cpu, cpu)
+        Dim results As New ProcessMonitoringResults(ProcessEndType.Killed, 3, "runtime limit", #12/15/2026 8:00:00 AM#, #12/15/2026 9:30:00 AM#, cpu, MinMaxAverage.FromValues({100.0}))
         results.ToFile(file)
         Dim loaded = ProcessMonitoringResults.FromFile(file)
         IO.File.Delete(file)
@@ -21,6 +21,7 @@ Public Class ProcessMonitoringTests
         Assert.Equal(3, loaded.ExitCode)
         Assert.Equal("runtime limit", loaded.TerminateReason)
         Assert.Equal(#12/15/2026 9:30:00 AM#, loaded.EndTime)
+        Assert.Equal({2.0, 9.0, 5.0, 100.0}, {loaded.CpuUsagePercent.Min, loaded.CpuUsagePercent.Max, loaded.CpuUsagePercent.Average, loaded.MemoryUsageKb.Max})
         Assert.Null(ProcessMonitoringResults.FromFile(file))
     End Sub
 

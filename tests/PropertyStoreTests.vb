@@ -53,7 +53,7 @@ Public Class PropertyStoreTests
             End Set
         End Property
 
-        <DefaultValue("5"), ExcludeFromResetToDefaultValue, ToStringSettings(False, True)>
+        <DefaultValue("5"), ExcludeFromResetToDefaultValue, ResetAlso("UserName"), ToStringSettings(False, True)>
         Public Property Retries As Integer
             Get
                 Return GetValue(Of Integer)()

@@ -9,6 +9,11 @@ Public Class ResultTests
         ok.ResultMsgAdd("3 rows")
         Assert.True(ok.ResultIsEverythingOk)
         Assert.Equal("Load OK 3 rows", ok.ResultMsgEvaluate)
+        Dim stream As New IO.MemoryStream
+        Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+        formatter.Serialize(stream, ok)
+        stream.Position = 0
+        Assert.Equal("Load OK 3 rows", CType(formatter.Deserialize(stream), JF_Return_cls).ResultMsgEvaluate)
 
         Dim failed As New JF_Return_cls With {.ErrMsg_enum = JF_ErrHandler_cls.Appl_ErrMsg_Enum.err0101_FileNotFound, .ErrMsg = "missing.txt"}
         Assert.False(failed.ResultIsEverythingOk)

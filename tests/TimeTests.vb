@@ -171,6 +171,9 @@ Public Class TimeTests
         Assert.Equal(2, scheduler.JobClientControl_Obj.JobExecuteMax)
         Assert.False(scheduler.ScheduleString_Valid_by_Time(#12/15/2026 8:35:00 AM#, #12/15/2026 8:32:00 AM#, schedule, tenMinutes, 4, 30))
         Assert.False(scheduler.ScheduleString_Valid_by_Time(#12/15/2026 8:45:00 AM#, schedule, tenMinutes, 4, 30))
+        Assert.True(scheduler.ScheduleString_Valid_by_Time(#12/15/2026 3:05:00 PM#, "[REDO=25200 TS=08:00-20:00]", tenMinutes, 4, 30))
+        Assert.True(scheduler.ScheduleString_Valid_by_Time(#12/15/2026 9:00:00 AM#, "[TS=08:00-12:00" & vbCrLf & "WD=1-5  JOBSMAX=3]", halfHour, 4, 30))
+        Assert.Equal(3, scheduler.JobClientControl_Obj.JobExecuteMax)
 
         Assert.True(scheduler.ScheduleString_Valid_by_Time(#12/15/2026 9:00:00 AM#, "[TRW=7 TWW=x TS=08:00-12:00]", halfHour, 5, 45))
         Assert.Equal({7, 45}, {scheduler.TWR, scheduler.TWW})
@@ -186,6 +189,9 @@ Public Class TimeTests
         Assert.Contains("- Res:IsAllVaild................: True", scheduler.ToString)
         Assert.False(scheduler.ScheduleString_Valid_by_Time(#1/5/2027 6:10:00 PM#, schedule, halfHour, 4, 30))
         Assert.Equal(0, scheduler.JobClientControl_Obj.JobExecuteMax)
+        Assert.True(scheduler.ScheduleString_is_AtEndOfTime)
+        Assert.True(scheduler.ScheduleString_Valid_by_Time(#1/5/2027 1:10:00 PM#, "[TP=13:00]", halfHour, 4, 30))
+        Assert.False(scheduler.ScheduleString_Valid_by_Time(#1/5/2027 1:10:00 PM#, "[TS=08:00]", halfHour, 4, 30))
         Assert.True(scheduler.ScheduleString_is_AtEndOfTime)
 
         Assert.True(scheduler.ScheduleString_Valid_by_Time(#1/5/2027 6:10:00 PM#, "  ", halfHour, 4, 30))

@@ -15,6 +15,8 @@ Namespace ProcessMonitoring.Results
 			Me.TerminateReason = terminateReason
 			Me.StartTime = startTime
 			Me.EndTime = endTime
+			Me.CpuUsagePercent = cpuUsagePercent
+			Me.MemoryUsageKb = memoryUsageKb
 		End Sub
 
 		''' <summary>
@@ -27,6 +29,8 @@ Namespace ProcessMonitoring.Results
 		Public Property StartTime As DateTime
 		Public Property EndTime As DateTime
 
+		Public Property CpuUsagePercent As MinMaxAverage
+		Public Property MemoryUsageKb As MinMaxAverage
 
 		''' <summary>
 		''' Any write error is caught and dropped, so a failed save shows only as a missing or
