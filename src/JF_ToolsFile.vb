@@ -217,16 +217,16 @@ Public Module JF_ToolsFile
         Public Sub FileReadAllText(ByVal Encoding_p As System.Text.Encoding)
             Try
                 ResetToDefaultVaule()
-                Dim File_tr As StreamReader = My.Computer.FileSystem.OpenTextFileReader(Me.FileDef.File_DPNE, Encoding_p)
-                ' Closing the reader closes this base stream too, so FileStream refers to a closed
-                ' stream after a read.
-                Me.FileStream = File_tr.BaseStream
-                Do
-                    ' The line is read before EOF is tested. On an empty file ReadLine returns
-                    ' Nothing, which ListOfString_AddString ignores, so the list stays empty.
-                    Me.ListOfString_AddString(File_tr.ReadLine)
-                Loop Until File_tr.EndOfStream = True
-                File_tr.Close()
+                Using File_tr As StreamReader = My.Computer.FileSystem.OpenTextFileReader(Me.FileDef.File_DPNE, Encoding_p)
+                    ' Closing the reader closes this base stream too, so FileStream refers to a closed
+                    ' stream after a read.
+                    Me.FileStream = File_tr.BaseStream
+                    Do
+                        ' The line is read before EOF is tested. On an empty file ReadLine returns
+                        ' Nothing, which ListOfString_AddString ignores, so the list stays empty.
+                        Me.ListOfString_AddString(File_tr.ReadLine)
+                    Loop Until File_tr.EndOfStream = True
+                End Using
                 Me.Result.ResetResultValuesToOk()
             Catch ex As Exception
                 ' On failure the partly read lines are discarded, and Result carries the
@@ -244,15 +244,14 @@ Public Module JF_ToolsFile
         End Sub
         Public Sub FileWriteAllText(ByVal File_DPNE_p As String, ByVal StringList_p As List(Of String), ByVal Encoding_p As System.Text.Encoding, ByVal AppendFile_p As Boolean)
             Try
-                Dim FileWriter_lp As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(File_DPNE_p, AppendFile_p, Encoding_p)
-                For Each StringItem As String In StringList_p
-                    FileWriter_lp.WriteLine(StringItem)
-                Next
-                FileWriter_lp.Close()
+                Using FileWriter_lp As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(File_DPNE_p, AppendFile_p, Encoding_p)
+                    For Each StringItem As String In StringList_p
+                        FileWriter_lp.WriteLine(StringItem)
+                    Next
+                End Using
             Catch ex As Exception
-                ' A write failure also clears the in-memory lines and caches. Result is changed
+                ' The lines in memory are kept, so they can be written again. Result is changed
                 ' only on failure.
-                ResetToDefaultVaule()
                 Me.Result.ReturnBol = False
                 Me.Result.Ex = ex
             End Try
@@ -719,8 +718,10 @@ Public Module JF_ToolsFile
             '--------------S-----------------------------S
             DateTimeFormat_p &= DateTime_p.Second.ToString.PadLeft(2, CChar("0"))
         End If
-        ' Format_YYYY_MM_DD (32) is also >= 16, so here it returns the full date-and-time form
-        ' with "-" between the time parts.
+        ' Format_YYYY_MM_DD (32) is also >= 16, so it is handled first.
+        If DateTimeFormat_enum_p = DateTimeFormat_enum.Format_YYYY_MM_DD Then
+            Return DateTime_p.Year.ToString() & "-" & DateTime_p.Month.ToString.PadLeft(2, CChar("0")) & "-" & DateTime_p.Day.ToString.PadLeft(2, CChar("0"))
+        End If
         If DateTimeFormat_enum_p >= DateTimeFormat_enum.Format_YYYY_MM_DD_H_M_S Then
             Dim DateTimeFormat_t As String = DateTime_p.Year.ToString() & "-" & DateTime_p.Month.ToString.PadLeft(2, CChar("0")) & "-" & DateTime_p.Day.ToString.PadLeft(2, CChar("0")) & "_" _
                                  & DateTime_p.Hour.ToString.PadLeft(2, CChar("0")) & "-" & DateTime_p.Minute.ToString.PadLeft(2, CChar("0")) & "-" & DateTime_p.Second.ToString.PadLeft(2, CChar("0"))
@@ -923,14 +924,15 @@ Public Module JF_ToolsFile
                 Dim DestinationFileOrDirName_t As String = Path.Combine(destinationPath_p, infos.Name)
                 If TypeOf infos Is FileInfo Then
                     If IncludeFilesRegexConvMatch_lp.Success = True Then
-                        ' Return_lp is replaced for each copied file, so the returned object
-                        ' reflects only the last file copied at this folder level.
-                        Return_lp = FileCopySnyc(infos.FullName, DestinationFileOrDirName_t, ChkFileSize_p, ChkFileLastWriteTime_p)
+                        ' Return_lp is replaced for each copied file until one fails, so the
+                        ' returned object holds the first failure, or else the last file copied.
+                        Dim FileCopy_res As JF_Return_cls = FileCopySnyc(infos.FullName, DestinationFileOrDirName_t, ChkFileSize_p, ChkFileLastWriteTime_p)
+                        If Return_lp.ExUp = False Then Return_lp = FileCopy_res
                     End If
                 Else
-                    ' The result of the recursive call is not used, so its errors do not reach the
-                    ' caller.
-                    DirCopyUpdate(infos.FullName, DestinationFileOrDirName_t, IncludeFilesRegex_p, ExcludeFilesOrDirsRegex_p, ChkFileSize_p, ChkFileLastWriteTime_p)
+                    ' A failure in a subfolder reaches the caller too, unless one came before.
+                    Dim DirCopy_res As JF_Return_cls = DirCopyUpdate(infos.FullName, DestinationFileOrDirName_t, IncludeFilesRegex_p, ExcludeFilesOrDirsRegex_p, ChkFileSize_p, ChkFileLastWriteTime_p)
+                    If Return_lp.ExUp = False AndAlso DirCopy_res.ExUp Then Return_lp = DirCopy_res
                 End If
             Next
         Catch ex As Exception
@@ -982,7 +984,12 @@ Public Module JF_ToolsFile
         End If
         Try
             Try
-                My.Computer.FileSystem.DeleteDirectory(Dir_DP_p, FileIO.DeleteDirectoryOption.DeleteAllContents)
+                ' Only the overloads with a UIOption take the recycle option.
+                If FileIO_RecycleOption_p = FileIO.RecycleOption.SendToRecycleBin Then
+                    My.Computer.FileSystem.DeleteDirectory(Dir_DP_p, FileIO.UIOption.OnlyErrorDialogs, FileIO_RecycleOption_p)
+                Else
+                    My.Computer.FileSystem.DeleteDirectory(Dir_DP_p, FileIO.DeleteDirectoryOption.DeleteAllContents)
+                End If
                 Return_lp.ReturnBol = True
                 Return Return_lp
             Catch ex As Exception
@@ -991,7 +998,11 @@ Public Module JF_ToolsFile
             End Try
             'Es konnten nicht alle Dateien eines Diretories gelöscht werden, weil ein Diretory oder eine Datei als ReadOnly markiert ist
             JF_ToolsFile.DirAllFilesEditAttr(Dir_DP_p, False, FileAttributes.ReadOnly)
-            My.Computer.FileSystem.DeleteDirectory(Dir_DP_p, FileIO.DeleteDirectoryOption.DeleteAllContents)
+            If FileIO_RecycleOption_p = FileIO.RecycleOption.SendToRecycleBin Then
+                My.Computer.FileSystem.DeleteDirectory(Dir_DP_p, FileIO.UIOption.OnlyErrorDialogs, FileIO_RecycleOption_p)
+            Else
+                My.Computer.FileSystem.DeleteDirectory(Dir_DP_p, FileIO.DeleteDirectoryOption.DeleteAllContents)
+            End If
             Return_lp.ResetResultValuesToOk()
         Catch ex As Exception
             Return_lp.ExUp = True

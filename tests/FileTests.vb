@@ -61,7 +61,7 @@ Public Class FileTests
         reader.FileWriteAllText(Path.Combine(folder, "no", "such", "dir.txt"), False)
         Assert.False(reader.Result.ReturnBol)
         Assert.NotNull(reader.Result.Ex)
-        Assert.Equal(0, reader.nLines)
+        Assert.Equal(1, reader.nLines)
         Directory.Delete(folder, True)
     End Sub
 
@@ -177,6 +177,10 @@ Public Class FileTests
         Assert.True(IO.File.Exists(Path.Combine(target, "b.log")))
         Assert.True(IO.File.Exists(Path.Combine(target, "sub", "c.txt")))
         Assert.False(Directory.Exists(Path.Combine(target, "skip")))
+        Directory.CreateDirectory(Path.Combine(source, "more"))
+        IO.File.WriteAllText(Path.Combine(source, "more", "e.txt"), "e")
+        IO.File.WriteAllText(Path.Combine(target, "more"), "a file where the folder goes")
+        Assert.NotNull(JF_ToolsFile.DirCopyUpdate(source, target, ExcludeFilesOrDirsRegex_p:="^skip$").Ex)
 
         Dim onlyText = NewFolder()
         JF_ToolsFile.DirCopyUpdate(source, onlyText, "\.txt$")

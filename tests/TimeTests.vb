@@ -48,7 +48,7 @@ Public Class TimeTests
         Assert.Equal("2612150805", JF_ToolsFile.DateTimeCompact(d))
         Assert.Equal("261215080509", JF_ToolsFile.DateTimeCompact(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYMMDDHMS))
         Assert.Equal("2026-12-15_08-05-09", JF_ToolsFile.DateTimeCompact(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYYY_MM_DD_H_M_S))
-        Assert.Equal("2026-12-15_08-05-09", JF_ToolsFile.DateTimeCompact(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYYY_MM_DD))
+        Assert.Equal("2026-12-15", JF_ToolsFile.DateTimeCompact(d, JF_ToolsFile.DateTimeFormat_enum.Format_YYYY_MM_DD))
         Assert.Equal("15.12.2026 08:05:09.007", JF_ToolsFile.DateTimeFormat(d, JF_ToolsFile.DateTimeFormat2_enum.DDMMYYHMSMS, 4))
         Assert.Equal("15.12.26", JF_ToolsFile.DateTimeFormat(d, JF_ToolsFile.DateTimeFormat2_enum.DDMMYY))
         Assert.Equal("15.12.2026 08:05", JF_ToolsFile.DateTimeFormat(d, JF_ToolsFile.DateTimeFormat2_enum.DDMMYYHM, 3))
