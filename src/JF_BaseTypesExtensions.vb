@@ -97,21 +97,21 @@ Public Class JF_Stopwatchs_cls
                If .StartTime < CurrentStartTime Then CurrentStartTime = .StartTime
             End With
          Next
-         If CurrentStartTime < New DateTime(1900, 1, 1) Then CurrentStartTime = New DateTime(1900, 1, 1)
+         If CurrentStartTime < JF_ToolsFile.JF_DateReset Then CurrentStartTime = JF_ToolsFile.JF_DateReset
          Return CurrentStartTime
       End Get
    End Property
 
    Function TimeGetForPrint(Time_p As Date) As String
-      If Time_p <= New Date(1900, 1, 1) Then Return "!!-- not set --!!"
+      If Time_p <= JF_ToolsFile.JF_DateReset Then Return "!!-- not set --!!"
       Return JF_ToolsFile.DateTimeFormat(Time_p, JF_ToolsFile.DateTimeFormat2_enum.DDMMYYHMSMS, 2)
    End Function
 
    Public Readonly Property StopTime As DateTime
       Get
-         ' Stays at 1900-01-01 when no stopwatch was stopped, which TimeGetForPrint prints as not
+         ' Stays at JF_DateReset when no stopwatch was stopped, which TimeGetForPrint prints as not
          ' set.
-         Dim CurrentStopTime As DateTime = New DateTime(1900, 1, 1)
+         Dim CurrentStopTime As DateTime = JF_ToolsFile.JF_DateReset
          For Each StopWatch_obj In Me.StopWatchs_Objs
             With StopWatch_obj
                If .StopTime > CurrentStopTime Then CurrentStopTime = .StopTime

@@ -40,7 +40,7 @@ Public Class JF_Time_cls
     Public Shared Function TimeCalcEstimation_AsString(EntireN_p As Long, CurrentN_p As Long, StartTime_p As Date,
                                                     CompareTime_p As Date, Optional ByRef PercentDone_r As Double = -1, Optional ByRef DoRunOk_r As Boolean = True) As String
         Dim sRetVal As String = ""
-        Dim dtbEstimatedEnd = CDate("1.1.1900")
+        Dim dtbEstimatedEnd = JF_ToolsFile.JF_DateReset
         DoRunOk_r = True
         Try
             ' When CurrentN_p is 0 the ratio is Infinity and CLng below throws, so the Catch

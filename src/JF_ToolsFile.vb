@@ -659,7 +659,7 @@ Public Module JF_ToolsFile
     End Function
 
     'Funktion, die aus dem Filename (optional mit Path) einen Dateinamen generiert, an welchem die Zeit der Datei angehängt wurde
-    Public Function ParsePath_NExtendWithDateAndTime(ByVal FileIn_DPNE As String, Optional ByVal DateTime_in As DateTime = #1/1/1900#, Optional ByVal DateTimeForFileExtend_ienum As DateTimeFormat_enum = DateTimeFormat_enum.Format_YYMMDDHM) As String
+    Public Function ParsePath_NExtendWithDateAndTime(ByVal FileIn_DPNE As String, Optional ByVal DateTime_in As DateTime = JF_DateReset, Optional ByVal DateTimeForFileExtend_ienum As DateTimeFormat_enum = DateTimeFormat_enum.Format_YYMMDDHM) As String
         Return ParsePath_DPN(FileIn_DPNE) & "_" & DateTimeForFileExtend(DateTime_in, DateTimeForFileExtend_ienum) & ParsePath_E(FileIn_DPNE)
     End Function
 
@@ -667,7 +667,7 @@ Public Module JF_ToolsFile
     Public Function DateTimeForFileExtend(ByVal DateTime_p As DateTime, _
                                           Optional ByVal DateTimeFormat_enum_p As DateTimeFormat_enum = DateTimeFormat_enum.Format_YYMMDDHM) As String
         ' The JF_DateReset value stands for "now". It therefore cannot be stamped as itself.
-        If DateTime_p = #1/1/1900# Then
+        If DateTime_p = JF_DateReset Then
             DateTime_p = Now
         End If
         Dim DateTimeFormat_p As String = ""
@@ -702,7 +702,7 @@ Public Module JF_ToolsFile
     'Funktion gibt ein Datum im kompakten Format YYMMDD zurück
     Public Function DateTimeCompact(ByVal DateTime_p As DateTime, _
                                     Optional ByVal DateTimeFormat_enum_p As DateTimeFormat_enum = DateTimeFormat_enum.Format_YYMMDDHM) As String
-        If DateTime_p = #1/1/1900# Then
+        If DateTime_p = JF_DateReset Then
             DateTime_p = Now
         End If
         Dim DateTimeFormat_p As String = DateTime_p.Year.ToString.Substring(2) & DateTime_p.Month.ToString.PadLeft(2, CChar("0")) & DateTime_p.Day.ToString.PadLeft(2, CChar("0"))

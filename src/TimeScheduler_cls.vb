@@ -18,7 +18,7 @@ Public Class TimeScheduler_cls
    ''' </summary>
    ReadOnly Property ScheduleIsDateSpan As Boolean
       Get
-         Return If(ScheduleDatumDay1Left <> #1/1/1900# And ScheduleDatumDay2Right <> #1/1/1900#, True, False)
+         Return If(ScheduleDatumDay1Left <> JF_DateReset And ScheduleDatumDay2Right <> JF_DateReset, True, False)
       End Get
    End Property
 
@@ -27,11 +27,11 @@ Public Class TimeScheduler_cls
    ''' <summary>
    ''' ResetToDefaultValues clears these, so a DA range holds only for its own segment.
    ''' </summary>
-   Public ScheduleDatumDay1Left As Date = #1/1/1900#
-   Public ScheduleDatumDay2Right As Date = #1/1/1900#
+   Public ScheduleDatumDay1Left As Date = JF_DateReset
+   Public ScheduleDatumDay2Right As Date = JF_DateReset
 
    ' Parameter
-   Public DateTimeCompare_p As Date = #1/1/1900#
+   Public DateTimeCompare_p As Date = JF_DateReset
    Public PLastStart_DateTime As Date
    Public TimeScheduleString As String = ""
    Public TimeScheduleDescripton_p As String = ""
@@ -56,12 +56,12 @@ Public Class TimeScheduler_cls
       ResultIsTimePoint = False
       ResultIsDateDependent = False
       ResultScheduldeDateTimeIsValid = False
-      ResultSchedulerTimePoint = #1/1/1900#
+      ResultSchedulerTimePoint = JF_DateReset
 
-      TS_TimeL_DT = #1/1/1900#
-      TS_TimeR_DT = #1/1/1900#
-      ScheduleDatumDay1Left = #1/1/1900#
-      ScheduleDatumDay2Right = #1/1/1900#
+      TS_TimeL_DT = JF_DateReset
+      TS_TimeR_DT = JF_DateReset
+      ScheduleDatumDay1Left = JF_DateReset
+      ScheduleDatumDay2Right = JF_DateReset
 
       ResultTimeOk = False
       ResultWeekDayOk = False
@@ -87,22 +87,22 @@ Public Class TimeScheduler_cls
 
    ''' <summary>
    ''' This gives the latest end of all segments: the latest DA date plus the latest TS/TP time of
-   ''' that segment. A segment without DA contributes only 1/1/1900 plus its time, so a schedule
+   ''' that segment. A segment without DA contributes only JF_DateReset plus its time, so a schedule
    ''' with no DA reports True for any later compare time.
    ''' </summary>
    Function ScheduleString_is_AtEndOfTime() As Boolean    ' nur für die Fehlerbehandlung DatetimePoint,can't be Datetimspanne or Weekday, Daydate
-      Dim TS_EndDateTime As Date = #1/1/1900#
-      Dim TS_EndDate As Date = #1/1/1900#
-      Dim TS_EndTime As Date = #1/1/1900#
-      Dim DateTS_TSRight As Date = #1/1/1900#
+      Dim TS_EndDateTime As Date = JF_DateReset
+      Dim TS_EndDate As Date = JF_DateReset
+      Dim TS_EndTime As Date = JF_DateReset
+      Dim DateTS_TSRight As Date = JF_DateReset
       ' This splits TimeScheduleString, which keeps its original case and line breaks, unlike the
       ' cleaned copy parsed in ScheduleString_Valid_by_Time.
       Dim ScheduleString_strArray = TimeScheduleString.Trim.Split({"[", "]"}, System.StringSplitOptions.RemoveEmptyEntries)
 
       For Each ScheduleSegment As String In ScheduleString_strArray
-         TS_EndDateTime = #1/1/1900#
-         TS_EndDate = #1/1/1900#
-         DateTS_TSRight = #1/1/1900#
+         TS_EndDateTime = JF_DateReset
+         TS_EndDate = JF_DateReset
+         DateTS_TSRight = JF_DateReset
 
          If (ScheduleSegment.Trim <> "") Then        '  ScheduleString muss mindestens ein nicht leere Zeichenfolge enthalten
             Dim TS_StringSegment_SingleItem_strArray() As String = ScheduleSegment.Trim.Split({";", " "}, StringSplitOptions.RemoveEmptyEntries)
@@ -122,19 +122,19 @@ Public Class TimeScheduler_cls
                            Dim TimeSpan_strArray() As String = Value.Split({"-"}, StringSplitOptions.RemoveEmptyEntries)
                            ' As in ScheduleString_Valid_by_Time, only a TS with both ends counts.
                            If TimeSpan_strArray.GetUpperBound(0) = 1 Then
-                              DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(0), #1/1/1900#))
-                              DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(1), #1/1/1900#))
+                              DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(0), JF_DateReset))
+                              DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(1), JF_DateReset))
                            End If
                         Case "TP"
-                           DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(Value, #1/1/1900#))
+                           DateTS_TSRight = TimeGetMax(DateTS_TSRight, JF_Tools.CTypeTryDefault(Of Date)(Value, JF_DateReset))
                         Case "DA"
                            Dim DateDependent_strArray() As String = Value.Split({"-"}, StringSplitOptions.RemoveEmptyEntries)
                            Select Case DateDependent_strArray.Length
                               Case 1
-                                 TS_EndDate = DateTimeGetMax(TS_EndDate, JF_Tools.CTypeTryDefault(Of Date)(Value, #1/1/1900#))
+                                 TS_EndDate = DateTimeGetMax(TS_EndDate, JF_Tools.CTypeTryDefault(Of Date)(Value, JF_DateReset))
                               Case Is > 1
-                                 TS_EndDate = DateTimeGetMax(TS_EndDate, JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(0), #1/1/1900#))
-                                 TS_EndDate = DateTimeGetMax(TS_EndDate, JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(1), #1/1/1900#))
+                                 TS_EndDate = DateTimeGetMax(TS_EndDate, JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(0), JF_DateReset))
+                                 TS_EndDate = DateTimeGetMax(TS_EndDate, JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(1), JF_DateReset))
                            End Select
                      End Select
                   End If
@@ -148,17 +148,17 @@ Public Class TimeScheduler_cls
    End Function
 
    ''' <summary>
-   ''' The full date and time are compared here. The 1/1/1900 value never wins.
+   ''' The full date and time are compared here. The JF_DateReset value never wins.
    ''' </summary>
    Private Function DateTimeGetMax(DateTimeMaxCurr As Date, DateTimeNew As Date) As Date
-      Return If(DateTimeNew <> #1/1/1900# And DateTimeNew > DateTimeMaxCurr, DateTimeNew, DateTimeMaxCurr)
+      Return If(DateTimeNew <> JF_DateReset And DateTimeNew > DateTimeMaxCurr, DateTimeNew, DateTimeMaxCurr)
    End Function
    ''' <summary>
-   ''' Only the time of day is compared here. The 1/1/1900 value returned for an unparsed entry
+   ''' Only the time of day is compared here. The JF_DateReset value returned for an unparsed entry
    ''' never wins.
    ''' </summary>
    Private Function TimeGetMax(DateTimeMaxCurr As Date, DateTimeNew As Date) As Date
-      Return If(DateTimeNew <> #1/1/1900# And DateTimeNew.TimeOfDay > DateTimeMaxCurr.TimeOfDay, DateTimeNew, DateTimeMaxCurr)
+      Return If(DateTimeNew <> JF_DateReset And DateTimeNew.TimeOfDay > DateTimeMaxCurr.TimeOfDay, DateTimeNew, DateTimeMaxCurr)
    End Function
    ''' <summary>
    ''' ItemName must be upper case, since it is matched ordinally against the upper-cased entry.
@@ -191,7 +191,7 @@ Public Class TimeScheduler_cls
              StringFormatForOutput.ObjectText("- Has:TimePoint", ResultIsTimePoint, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Has:DateDependent", ResultIsDateDependent, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Has:DatePoint", ResultIsDatePoint, 34) & vbNewLine &
-             StringFormatForOutput.ObjectText("- Has:SchedulerTimePoint", IIf(ResultSchedulerTimePoint <> #1/1/1900#, ResultSchedulerTimePoint.ToString, "- -").ToString, 34) & vbNewLine &
+             StringFormatForOutput.ObjectText("- Has:SchedulerTimePoint", IIf(ResultSchedulerTimePoint <> JF_DateReset, ResultSchedulerTimePoint.ToString, "- -").ToString, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:Action.RebootDo", JobClientControl_Obj.RebootDo, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:Action.JobExecuteMax", JobClientControl_Obj.JobExecuteMax, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:TWR.Time.Wait.Run", TWR, 34) & vbNewLine &
@@ -211,7 +211,7 @@ Public Class TimeScheduler_cls
       ' the schedule through ScheduleString_is_AtEndOfTime.
       Return StringFormatForOutput.ObjectText("- Par:TimeScheduleString", TimeScheduleString.Trim.TrimEnd(ControlChars.Cr).TrimEnd(ControlChars.Lf), 34).Replace(vbNewLine, vbNewLine & StrDup(28, " ")) & vbNewLine &
              StringFormatForOutput.ObjectText("- Par:DateTimeCompare", DateTimeCompare_p, 34) & vbNewLine &
-             StringFormatForOutput.ObjectText("- Par:DateTimePointLastRun", IIf(PLastStart_DateTime <> #1/1/1900#, PLastStart_DateTime.ToString, "- -").ToString, 34) & vbNewLine &
+             StringFormatForOutput.ObjectText("- Par:DateTimePointLastRun", IIf(PLastStart_DateTime <> JF_DateReset, PLastStart_DateTime.ToString, "- -").ToString, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:LastAnalysedSegment", ScheduleSegmentLastAnalysed, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:Schedule isAtEndOfTime", ScheduleString_is_AtEndOfTime.ToString, 34)
    End Function
@@ -344,12 +344,12 @@ Public Class TimeScheduler_cls
                         Case "TS"        ' day Time Scheduler TS, auswerten erst, später Ausführen
                            Dim TimeSpan_strArray() As String = Value.Split({"-"}, StringSplitOptions.RemoveEmptyEntries)
                            If TimeSpan_strArray.GetUpperBound(0) = 1 Then
-                              TS_TimeL_DT = JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(0), #1/1/1900#)
-                              TS_TimeR_DT = JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(1), #1/1/1900#)
+                              TS_TimeL_DT = JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(0), JF_DateReset)
+                              TS_TimeR_DT = JF_Tools.CTypeTryDefault(Of Date)(TimeSpan_strArray(1), JF_DateReset)
                               ResultIsTimeSpan = True
                               ResultIsDatePoint = False
 
-                              If TS_TimeL_DT <> #1/1/1900# And TS_TimeR_DT <> #1/1/1900# Then
+                              If TS_TimeL_DT <> JF_DateReset And TS_TimeR_DT <> JF_DateReset Then
                                  ' When the left time is not below the right one, the window wraps
                                  ' past midnight. 22:00-02:00 matches 23:30 and 01:00, and equal
                                  ' ends match the whole day. Both ends are inclusive here.
@@ -383,10 +383,10 @@ Public Class TimeScheduler_cls
                            End If
 
                         Case "TP"        ' day Time Pouint TR
-                           Dim TS_TimePoint As Date = JF_Tools.CTypeTryDefault(Of Date)(Value, #1/1/1900#)
-                           If TS_TimePoint <> #1/1/1900# Then
+                           Dim TS_TimePoint As Date = JF_Tools.CTypeTryDefault(Of Date)(Value, JF_DateReset)
+                           If TS_TimePoint <> JF_DateReset Then
 
-                              Dim TimeSt_Next As Date = #1/1/1900#
+                              Dim TimeSt_Next As Date = JF_DateReset
 
                               ' A year of 1 or less marks a time-only value. It is placed on the
                               ' compare date, or on today when the compare date is unset.
@@ -404,7 +404,7 @@ Public Class TimeScheduler_cls
                               ' window that never matches.
                               If ScheduleSegmentNext.Contains("TP=") Then
                                  Dim TimeSt_Next_str = JF_ToolsString.StringFindNextWordBetweenWord(ScheduleSegmentNext.Trim, "TP=", " ", 1, 0, "")
-                                 TimeSt_Next = JF_Tools.CTypeTryDefault(Of Date)(TimeSt_Next_str, #1/1/1900#)
+                                 TimeSt_Next = JF_Tools.CTypeTryDefault(Of Date)(TimeSt_Next_str, JF_DateReset)
                                  If TimeSt_Next.Year <= 1 Then
                                     TimeSt_Next = TS_TimePoint.Date.AddTicks(TimeSt_Next.TimeOfDay.Ticks)
                                  End If
@@ -412,7 +412,7 @@ Public Class TimeScheduler_cls
 
                               ' With no following TP, or the last segment (whose next segment is
                               ' itself), the window is the point plus ScheduleTimeSpann.
-                              If TimeSt_Next = #1/1/1900# Or TimeSt_Next = TS_TimePoint Then
+                              If TimeSt_Next = JF_DateReset Or TimeSt_Next = TS_TimePoint Then
                                  TimeSt_Next = TS_TimePoint.Add(ScheduleTimeSpann)
                               Else  ' DateTime zusammen bauen
                                  If TimeSt_Next.Year <= 1 Then
@@ -432,18 +432,18 @@ Public Class TimeScheduler_cls
                            Dim DateDependent_strArray() As String = Value.Split({"-"}, StringSplitOptions.RemoveEmptyEntries)
                            Select Case DateDependent_strArray.Length
                               Case 1
-                                 ScheduleDatumDay1Left = JF_Tools.CTypeTryDefault(Of Date)(Value, #1/1/1900#)
-                                 If ScheduleDatumDay1Left <> #1/1/1900# Then
+                                 ScheduleDatumDay1Left = JF_Tools.CTypeTryDefault(Of Date)(Value, JF_DateReset)
+                                 If ScheduleDatumDay1Left <> JF_DateReset Then
                                     ResultIsDatePoint = True
                                     If TimePointCompare_p.Date = ScheduleDatumDay1Left.Date Then
                                        ResultDateOk = True    ' nur wenn ein treffer
                                     End If
                                  End If
                               Case Is > 1
-                                 ScheduleDatumDay1Left = JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(0), #1/1/1900#)
-                                 ScheduleDatumDay2Right = JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(1), #1/1/1900#)
+                                 ScheduleDatumDay1Left = JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(0), JF_DateReset)
+                                 ScheduleDatumDay2Right = JF_Tools.CTypeTryDefault(Of Date)(DateDependent_strArray(1), JF_DateReset)
 
-                                 If ScheduleDatumDay1Left <> #1/1/1900# And ScheduleDatumDay2Right <> #1/1/1900# Then
+                                 If ScheduleDatumDay1Left <> JF_DateReset And ScheduleDatumDay2Right <> JF_DateReset Then
                                     ResultIsDatePoint = False
                                     If TimePointCompare_p.Date >= ScheduleDatumDay1Left And TimePointCompare_p.Date <= ScheduleDatumDay2Right Then
                                        ResultDateOk = True    ' nur wenn ein treffer
@@ -455,16 +455,16 @@ Public Class TimeScheduler_cls
                            JobClientControl_Obj.RebootDo = False
                            Dim BootTimeSpan_strArray() As String = Value.Split({"-"}, StringSplitOptions.RemoveEmptyEntries)
 
-                           Dim BootTimeL_DT As Date = #1/1/1900#
-                           Dim BootTimeR_DT As Date = #1/1/1900#
+                           Dim BootTimeL_DT As Date = JF_DateReset
+                           Dim BootTimeR_DT As Date = JF_DateReset
 
                            If BootTimeSpan_strArray.GetUpperBound(0) = 1 Then
-                              BootTimeL_DT = JF_Tools.CTypeTryDefault(Of Date)(BootTimeSpan_strArray(0), #1/1/1900#)
-                              BootTimeR_DT = JF_Tools.CTypeTryDefault(Of Date)(BootTimeSpan_strArray(1), #1/1/1900#)
+                              BootTimeL_DT = JF_Tools.CTypeTryDefault(Of Date)(BootTimeSpan_strArray(0), JF_DateReset)
+                              BootTimeR_DT = JF_Tools.CTypeTryDefault(Of Date)(BootTimeSpan_strArray(1), JF_DateReset)
                               ResultIsTimeSpan = True
                               ResultIsDatePoint = False
 
-                              If BootTimeL_DT <> #1/1/1900# And BootTimeR_DT <> #1/1/1900# Then
+                              If BootTimeL_DT <> JF_DateReset And BootTimeR_DT <> JF_DateReset Then
                                  If BootTimeL_DT < BootTimeR_DT Then
                                     If TimePointCompare_p.TimeOfDay >= BootTimeL_DT.TimeOfDay And TimePointCompare_p.TimeOfDay <= BootTimeR_DT.TimeOfDay Then
                                        If ResultWeekDayOk Then
@@ -514,9 +514,9 @@ Public Class TimeScheduler_cls
 
    Function ScheduleString_Valid_by_Time(TimePointCompare_p As Date, TimeScheduleString_p As String, TimePointTimeSpann_p As TimeSpan, TRW_WaitTimeForNextServerConnection_DefaultValue_p As Integer, TWW_WaitWaitTime_DefaultValue_p As Integer) As Boolean
 
-      ' A last start of 1/1/1900 lies before any window start after 1900, so the first window
+      ' A last start of JF_DateReset lies before any window start after 1900, so the first window
       ' always qualifies.
-      Return ScheduleString_Valid_by_Time(TimePointCompare_p, #1/1/1900#, TimeScheduleString_p, TimePointTimeSpann_p, TRW_WaitTimeForNextServerConnection_DefaultValue_p, TWW_WaitWaitTime_DefaultValue_p)
+      Return ScheduleString_Valid_by_Time(TimePointCompare_p, JF_DateReset, TimeScheduleString_p, TimePointTimeSpann_p, TRW_WaitTimeForNextServerConnection_DefaultValue_p, TWW_WaitWaitTime_DefaultValue_p)
 
    End Function
    Function DateTimeCheckIf_Run(TimePoint_Comp_p As Date, StartLast_p As Date, TimePoint_Left_p As Date, TimePoint_Right_p As Date, ResultWeekDayOk_p As Boolean, ScheduleIsDateSpan_P As Boolean, ScheduleDatumsDay1Left_p As Date, ScheduleDatumsDay2Right_p As Date) As Boolean
