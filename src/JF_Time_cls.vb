@@ -45,12 +45,12 @@ Public Class JF_Time_cls
         Try
             ' When CurrentN_p is 0 the ratio is Infinity and CLng below throws, so the Catch
             ' returns the fallback text with DoRunOk_r False. For example, 25 of 100 done after 10
-            ' minutes gives scle 4, so ts is 40 minutes.
-            Dim scle = CDbl(EntireN_p) / CDbl(CurrentN_p)
+            ' minutes gives scale 4, so ts is 40 minutes.
+            Dim scale = CDbl(EntireN_p) / CDbl(CurrentN_p)
             Dim tsDur = CompareTime_p.Subtract(StartTime_p) ' now()-start
             ' ts is the estimated total run from StartTime_p, not the time still remaining, and
             ' the duration text shows that total.
-            Dim ts = New TimeSpan(CLng(scle * (tsDur).Ticks))
+            Dim ts = New TimeSpan(CLng(scale * (tsDur).Ticks))
             dtbEstimatedEnd = StartTime_p + ts
 
             ' This is a fraction from 0 to 1. The P1 format multiplies it by 100, so 0.25 shows as
@@ -153,11 +153,11 @@ Public Class JF_Time_cls
 
         Dim sRetVal As String = ""
         If toLocalTime Then DateTime_p = DateTime_p.ToLocalTime
-        Dim s = DateTime_p.Day.ToString("00")
+        Dim d = DateTime_p.Day.ToString("00")
         Dim m = DateTime_p.Month.ToString("00")
         ' For example, year 2024 gives "24".
         Dim y = DateTime_p.Year.ToString("0000").Substring(2)
-        Dim y3 = DateTime_p.Year.ToString("0000")
+        Dim y4 = DateTime_p.Year.ToString("0000")
 
         ' Hour is 0 to 23, so the output is in 24-hour form.
         Dim h = DateTime_p.Hour.ToString("00")
@@ -166,17 +166,17 @@ Public Class JF_Time_cls
 
         Select Case DateTimeFormat_enum_p
             Case DateTimeF_enum.dd_MM_yy
-                sRetVal = s & "." & m & "." & y
+                sRetVal = d & "." & m & "." & y
             Case DateTimeF_enum.dd_MM_yyyy
-                sRetVal = s & "." & m & "." & y3
+                sRetVal = d & "." & m & "." & y4
             Case DateTimeF_enum.dd_MM_yy_hh_mm
-                sRetVal = s & "." & m & "." & y & " " & h & ":" & min
+                sRetVal = d & "." & m & "." & y & " " & h & ":" & min
             Case DateTimeF_enum.dd_MM_yy_hh_mm_ss
-                sRetVal = s & "." & m & "." & y & " " & h & ":" & min & ":" & sec
+                sRetVal = d & "." & m & "." & y & " " & h & ":" & min & ":" & sec
             Case DateTimeF_enum.dd_MM_yyyy_hh_mm
-                sRetVal = s & "." & m & "." & y3 & " " & h & ":" & min
+                sRetVal = d & "." & m & "." & y4 & " " & h & ":" & min
             Case DateTimeF_enum.dd_MM_yyyy_hh_mm_ss
-                sRetVal = s & "." & m & "." & y3 & " " & h & ":" & min & ":" & sec
+                sRetVal = d & "." & m & "." & y4 & " " & h & ":" & min & ":" & sec
             Case DateTimeF_enum.hh_mm_ss
                 sRetVal = h & ":" & min & ":" & sec
             Case DateTimeF_enum.hh_mm

@@ -480,10 +480,10 @@ Public Module JF_ToolsString
     ''' pass, so a run of up to 512 ends as one blank.
     ''' </summary>
     Function StringRemoveDoubledChar(ByVal str_p As String, ByVal charDublRemove_p As Char) As String
-        Dim bew = 0
+        Dim pass = 0
         Do
-            bew = bew + 1
-            If Not (str_p.Contains(charDublRemove_p & charDublRemove_p) And bew < 10) Then Exit Do
+            pass = pass + 1
+            If Not (str_p.Contains(charDublRemove_p & charDublRemove_p) And pass < 10) Then Exit Do
             str_p = str_p.Replace(charDublRemove_p & charDublRemove_p, " ")
         Loop
         Return str_p
@@ -671,21 +671,21 @@ Public Module JF_ToolsString
     ''' entry.
     ''' </summary>
     Function StringToListOfString(ByVal String_p As String) As List(Of String)
-        Dim bla As New List(Of String)
+        Dim lines As New List(Of String)
         For Each line In String_p.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None)
-            bla.Add(line)
+            lines.Add(line)
         Next
-        Return bla 'Speicher problem, memory usage
+        Return lines 'Speicher problem, memory usage
     End Function
     ''' <summary>
     ''' AppendLine adds a line break after every line, the last one too.
     ''' </summary>
     Function StringToTextStringBuilder(ByVal String_p As String) As StringBuilder
-        Dim bla As New StringBuilder
+        Dim textBuilder As New StringBuilder
         For Each line In String_p.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None)
-            bla.AppendLine(line)
+            textBuilder.AppendLine(line)
         Next
-        Return bla 'Speicher problem, memory usage
+        Return textBuilder 'Speicher problem, memory usage
     End Function
 
     ''' <summary>

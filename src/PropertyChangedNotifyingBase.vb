@@ -574,15 +574,15 @@ Public MustInherit Class PropertyChangedNotifyingBase
     For Each kvp In propertyDetailStore
       Dim propName = kvp.Key
       Dim propDetails = kvp.Value
-      Dim tosTings = propDetails.ToStringSettings
-      If tosTings.Exclude Then Continue For  ' Property is excluded from ToString() output
+      Dim toStringSettings = propDetails.ToStringSettings
+      If toStringSettings.Exclude Then Continue For  ' Property is excluded from ToString() output
 
-      Dim propLabel = If(tosTings.Label IsNot Nothing, tosTings.Label, propName)
+      Dim propLabel = If(toStringSettings.Label IsNot Nothing, toStringSettings.Label, propName)
       Dim propValue = Me.GetValue(Of Object)(propName)
 
       ' The value is compared with Object.Equals against the stored default, so an equal value of
       ' another boxed type is listed as changed.
-      If tosTings.IncludeDefaultValue OrElse includePropertiesWithDefaultValues OrElse Not Object.Equals(propValue, propDetails.DefaultValue) Then
+      If toStringSettings.IncludeDefaultValue OrElse includePropertiesWithDefaultValues OrElse Not Object.Equals(propValue, propDetails.DefaultValue) Then
         If sbPropertyNameValuePairs.Length > 0 Then sbPropertyNameValuePairs.Append("; ")
 
         ' For a Boolean, only the label is written and never its value. Under the default filter
@@ -594,7 +594,7 @@ Public MustInherit Class PropertyChangedNotifyingBase
           Dim strValue As String = String.Format("{0}", propValue)
           ' Left throws for a negative MaxValueStringLength, and a length of 0 writes an empty
           ' value.
-          If strValue.Length > tosTings.MaxValueStringLength Then strValue = Left(strValue, tosTings.MaxValueStringLength)
+          If strValue.Length > toStringSettings.MaxValueStringLength Then strValue = Left(strValue, toStringSettings.MaxValueStringLength)
 
           If Not String.IsNullOrEmpty(propLabel) Then
             sbPropertyNameValuePairs.AppendFormat("{0}={1}", propLabel, strValue)
