@@ -86,11 +86,9 @@ Public Class JF_ObjectSerialization_cls
    ''' <param name="encoding"></param>
    ''' <returns></returns>
    Function ReplaceInvalidCharsinXml(orgFileStream_p As StreamReader, encoding As System.Text.Encoding) As MemoryStream
-      ' Nothing as a Byte is 0, so the stream starts with zero capacity and grows while written.
-      Dim capacity_p As Byte = Nothing
-      Dim memStream_p As New MemoryStream(capacity_p)
+      Dim memStream_p As New MemoryStream()
       ' Not disposed, because closing the writer would also close the returned stream.
-      Dim StremWButMem = New StreamWriter(memStream_p, encoding)
+      Dim StreamW = New StreamWriter(memStream_p, encoding)
       Dim orgTextStr As String = orgFileStream_p.ReadToEnd
       orgTextStr = orgTextStr.Replace(ChrW(1), " "c)
 
@@ -98,8 +96,8 @@ Public Class JF_ObjectSerialization_cls
          orgTextStr = orgTextStr.Replace("&#x" & Hex(I) & ";", " ")
       Next
 
-      StremWButMem.Write(orgTextStr)
-      StremWButMem.Flush()
+      StreamW.Write(orgTextStr)
+      StreamW.Flush()
       ' Rewind so that the serializer reads from the start.
       memStream_p.Seek(0, SeekOrigin.Begin)
 
@@ -140,10 +138,10 @@ Public Class JF_ObjectSerialization_cls
       writer.Serialize(StreamW, ObjectToSerialize)
       StreamW.Flush()
 
-      Dim outputStr As New StreamReader(memStream_p, encoding)
+      Dim StreamR As New StreamReader(memStream_p, encoding)
       ' Serialize leaves the position at the end; without this ReadToEnd returns an empty string.
-      outputStr.BaseStream.Seek(0, SeekOrigin.Begin)
-      Return outputStr.ReadToEnd
+      StreamR.BaseStream.Seek(0, SeekOrigin.Begin)
+      Return StreamR.ReadToEnd
    End Function
 
 
