@@ -123,18 +123,15 @@ Public Class JF_Stopwatchs_cls
 
 
    Public Function ResultsPrint(Optional PrintStopWatchInfos_IfTimeTickesGEQ_p As Long = -1, Optional PrintInfoCol1With_p As Integer = 34) As String
-      Dim SumTicks As Long = 0
       Dim ResultStr As String = ""
       ' The same threshold filters the rows below, so each percentage is relative to the total of
       ' the printed rows.
-      With Me.Duration(PrintStopWatchInfos_IfTimeTickesGEQ_p)
-         SumTicks = .Ticks
-      End With
+      Dim SumTicks As Long = Me.Duration(PrintStopWatchInfos_IfTimeTickesGEQ_p).Ticks
 
-      ResultStr = JF_ToolsString.StringFormatForOutput.ObjectText("Perf Results from", $"{Title}", PrintInfoCol1With_p)
+      ResultStr = JF_ToolsString.StringFormatForOutput.ObjectText("Perf Results from", Title, PrintInfoCol1With_p)
       If Me.ProcessCurTitleDetails <> "" Then
          ResultStr = ResultStr & vbCrLf &
-            JF_ToolsString.StringFormatForOutput.ObjectText("addtitional info", $"{Me.ProcessCurTitleDetails.Replace(vbCrLf, vbCrLf & StrDup(PrintInfoCol1With_p, " "c))}", PrintInfoCol1With_p)
+            JF_ToolsString.StringFormatForOutput.ObjectText("addtitional info", Me.ProcessCurTitleDetails.Replace(vbCrLf, vbCrLf & StrDup(PrintInfoCol1With_p, " "c)), PrintInfoCol1With_p)
       End If
       ResultStr = ResultStr & vbCrLf &
          JF_ToolsString.StringFormatForOutput.ObjectText("Start time:", TimeGetForPrint(Me.StartTime), PrintInfoCol1With_p)

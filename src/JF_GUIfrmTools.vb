@@ -96,7 +96,7 @@ Public Class JF_GUIfrmTools
         ' The key is "[extension]__[name]_Control_PosLeft", for example
         ' "Main__Grid_Control_PosLeft". The height key puts the extension after the name, so
         ' changing either format orphans the values already stored.
-        Dim CtrName_lv As String = Control_p.Name.ToString
+        Dim CtrName_lv As String = Control_p.Name
 
         If Control_NameExtend_p <> "" Then
             'Name des Controls mit zusätzlichen Namen erweitern um eindeutigen Control-Namen zu erhalten
@@ -134,7 +134,7 @@ Public Class JF_GUIfrmTools
 
         ' The key is "[extension]__[name]_Control_PosTop", in the same order as the left-position
         ' key.
-        Dim CtrName_lv As String = Control_p.Name.ToString
+        Dim CtrName_lv As String = Control_p.Name
 
         If Control_NameExtend_p <> "" Then
             'Name des Controls mit zusätzlichen Namen erweitern um eindeutigen Control-Namen zu erhalten
@@ -242,7 +242,7 @@ Public Class JF_GUIfrmTools
 
         Dim CtrName_lv As String
 
-        CtrName_lv = Control_in.Name.ToString & "_Control_Text"
+        CtrName_lv = Control_in.Name & "_Control_Text"
 
         Try
             Select Case doLoadOrSave
@@ -266,7 +266,7 @@ Public Class JF_GUIfrmTools
 
         Dim CtrName_lv As String
 
-        CtrName_lv = Control_in.Name.ToString & "_Control_Text"
+        CtrName_lv = Control_in.Name & "_Control_Text"
 
         Try
             Select Case doLoadOrSave
@@ -292,8 +292,8 @@ Public Class JF_GUIfrmTools
         Dim CtrName_lv As String
         Dim CtrCheckedName_lv As String
 
-        CtrName_lv = DateTimePicker_In.Name.ToString & "_Control_Value"
-        CtrCheckedName_lv = DateTimePicker_In.Name.ToString & "_Control_CheckedValue"
+        CtrName_lv = DateTimePicker_In.Name & "_Control_Value"
+        CtrCheckedName_lv = DateTimePicker_In.Name & "_Control_CheckedValue"
         Try
             Select Case doLoadOrSave
                 Case LoadOrSave_Action.UserDefaultLoad
@@ -329,7 +329,7 @@ Public Class JF_GUIfrmTools
 
         Dim CtrName_lv As String
 
-        CtrName_lv = Control_in.Name.ToString & "_Control_Text"
+        CtrName_lv = Control_in.Name & "_Control_Text"
 
         Try
             Select Case doLoadOrSave
@@ -359,7 +359,7 @@ Public Class JF_GUIfrmTools
 
         ' The key is "[name]_[extension]_Control_Height", for example "Grid_Main_Control_Height".
         ' This order is the reverse of the position keys.
-        Dim CtrName_lv As String = Control_p.Name.ToString
+        Dim CtrName_lv As String = Control_p.Name
 
 
         If Control_NameExtend_p <> "" Then
@@ -396,7 +396,7 @@ Public Class JF_GUIfrmTools
                                 Optional ByVal Control_NameExtend_p As String = "")
 
         ' The key is "[name]_[extension]_Control_Width", in the same order as the height key.
-        Dim CtrName_lv As String = Control_p.Name.ToString
+        Dim CtrName_lv As String = Control_p.Name
 
         If Control_NameExtend_p <> "" Then
             'Name des Controls mit zusätzlichen Namen erweitern um eindeutigen Control-Namen zu erhalten

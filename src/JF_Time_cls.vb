@@ -7,9 +7,7 @@ Public Class JF_Time_cls
     ''' <summary>compares with tollerance Milliseconds. contains also the test with Nothing/Null, see @return</summary>
     ''' <returns>true: only: if one is Nothing but not the other </returns>
     Public Shared Function DateTimeDiffers(DateTime1_p As Date?, DateTime2_p As Date?, DateTimeMax_msec As Integer) As Boolean
-        Dim bRetVal As Boolean = True
-        bRetVal = DateTimeDiffers(DateTime1_p, DateTime2_p, TimeSpan.FromMilliseconds(DateTimeMax_msec))
-        Return bRetVal
+        Return DateTimeDiffers(DateTime1_p, DateTime2_p, TimeSpan.FromMilliseconds(DateTimeMax_msec))
     End Function
 
     ''' <summary>compares with tollerance TimeSpan. contains also the test with Nothing/Null, see @return</summary>

@@ -651,7 +651,7 @@ Public Module JF_ToolsFile
     'Replace the Extension of a filepath
     Public Function ParsePath_E_Replace(ByVal Path_p As String, ByVal ExtensionNew As String) As String
         ' A leading dot is optional, so "csv" and ".csv" both give "...\f.csv".
-        Return (ParsePath_DPN(Path_p) & "." & ExtensionNew.TrimStart(CChar("."c)))
+        Return (ParsePath_DPN(Path_p) & "." & ExtensionNew.TrimStart("."c))
     End Function
     'Extend the Name of a filepath and replace the Extension
     Public Function ParsePath_NExtendAtEnd_E_Replace(ByVal Path_p As String, ByVal NameExtendAtEnd As String, ByVal ExtensionNew As String) As String
@@ -902,10 +902,7 @@ Public Module JF_ToolsFile
                 ' and all files are copied unless excluded.
                 IncludeFilesRegex_p = "[a-zA-Z0-9_ ]*"
             End If
-            Dim IncludeFilesRegexConv_lp As Regex = Nothing
-            If IncludeFilesRegexConv_lp Is Nothing Then
-                IncludeFilesRegexConv_lp = New Regex(IncludeFilesRegex_p)
-            End If
+            Dim IncludeFilesRegexConv_lp As New Regex(IncludeFilesRegex_p)
             If ExcludeFilesOrDirsRegex_p = "" Then
                 ExcludeFilesOrDirsRegex_p = Nothing
             End If

@@ -224,7 +224,7 @@ Public MustInherit Class PropertyChangedNotifyingBase
     ' Only the first DefaultValueAttribute found is used.
     Dim attributeArray() As Object = propertyInfo.GetCustomAttributes(GetType(DefaultValueAttribute), inherit:=False)
     If attributeArray.Length > 0 Then
-      Dim defaultValueAttribute = DirectCast(Nothing, DefaultValueAttribute)
+      Dim defaultValueAttribute As DefaultValueAttribute = Nothing
       If CTypeTry(attributeArray(0), defaultValueAttribute) Then
         ' The attribute must already hold a DateTime, for example one built from GetType(DateTime)
         ' and one of the constants above, for the relative dates to be recognised. A String
@@ -375,7 +375,7 @@ Public MustInherit Class PropertyChangedNotifyingBase
   ''' </summary>
   ''' <remarks>This method is designed also NOT to raise the <see cref="System.ComponentModel.INotifyPropertyChanged.PropertyChanged"/> Event.</remarks>
   Protected Function GetValue(Of TValue)(<CallerMemberName> Optional propertyName As String = "") As TValue
-    Dim getValueHolder = DirectCast(Nothing, Object)
+    Dim getValueHolder As Object = Nothing
 
     Dim typedValue = GetDefaultValue(Of TValue)(propertyName)
     ' The PropertyValueGet event is raised only while the property has never been set. Once

@@ -18,7 +18,7 @@ Public Class TimeScheduler_cls
    ''' </summary>
    ReadOnly Property ScheduleIsDateSpan As Boolean
       Get
-         Return If(ScheduleDatumDay1Left <> JF_DateReset And ScheduleDatumDay2Right <> JF_DateReset, True, False)
+         Return ScheduleDatumDay1Left <> JF_DateReset And ScheduleDatumDay2Right <> JF_DateReset
       End Get
    End Property
 
@@ -112,8 +112,8 @@ Public Class TimeScheduler_cls
                Dim TS_SingleItem_ParKeySeparatorValue_strArray() As String = ScheduleSegmentLastAnalysedSingleItem.Split({"="}, StringSplitOptions.RemoveEmptyEntries)
 
                If TS_SingleItem_ParKeySeparatorValue_strArray.GetUpperBound(0) = 1 Then
-                  Dim Par As String = TS_SingleItem_ParKeySeparatorValue_strArray.GetValue(0)
-                  Dim Value As String = TS_SingleItem_ParKeySeparatorValue_strArray.GetValue(1)
+                  Dim Par As String = TS_SingleItem_ParKeySeparatorValue_strArray(0)
+                  Dim Value As String = TS_SingleItem_ParKeySeparatorValue_strArray(1)
 
                   If Par.Trim <> "" And Value.Trim <> "" Then   ' Key und Wert muss angegeben sein
 
@@ -144,7 +144,7 @@ Public Class TimeScheduler_cls
             TS_EndTime = DateTimeGetMax(TS_EndTime, TS_EndDateTime)
          End If
       Next
-      Return If(DateTimeCompare_p >= TS_EndTime, True, False)
+      Return DateTimeCompare_p >= TS_EndTime
    End Function
 
    ''' <summary>
@@ -191,7 +191,7 @@ Public Class TimeScheduler_cls
              StringFormatForOutput.ObjectText("- Has:TimePoint", ResultIsTimePoint, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Has:DateDependent", ResultIsDateDependent, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Has:DatePoint", ResultIsDatePoint, 34) & vbNewLine &
-             StringFormatForOutput.ObjectText("- Has:SchedulerTimePoint", IIf(ResultSchedulerTimePoint <> JF_DateReset, ResultSchedulerTimePoint.ToString, "- -").ToString, 34) & vbNewLine &
+             StringFormatForOutput.ObjectText("- Has:SchedulerTimePoint", If(ResultSchedulerTimePoint <> JF_DateReset, ResultSchedulerTimePoint.ToString, "- -"), 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:Action.RebootDo", JobClientControl_Obj.RebootDo, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:Action.JobExecuteMax", JobClientControl_Obj.JobExecuteMax, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:TWR.Time.Wait.Run", TWR, 34) & vbNewLine &
@@ -211,7 +211,7 @@ Public Class TimeScheduler_cls
       ' the schedule through ScheduleString_is_AtEndOfTime.
       Return StringFormatForOutput.ObjectText("- Par:TimeScheduleString", TimeScheduleString.Trim.TrimEnd(ControlChars.Cr).TrimEnd(ControlChars.Lf), 34).Replace(vbNewLine, vbNewLine & StrDup(28, " ")) & vbNewLine &
              StringFormatForOutput.ObjectText("- Par:DateTimeCompare", DateTimeCompare_p, 34) & vbNewLine &
-             StringFormatForOutput.ObjectText("- Par:DateTimePointLastRun", IIf(PLastStart_DateTime <> JF_DateReset, PLastStart_DateTime.ToString, "- -").ToString, 34) & vbNewLine &
+             StringFormatForOutput.ObjectText("- Par:DateTimePointLastRun", If(PLastStart_DateTime <> JF_DateReset, PLastStart_DateTime.ToString, "- -"), 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:LastAnalysedSegment", ScheduleSegmentLastAnalysed, 34) & vbNewLine &
              StringFormatForOutput.ObjectText("- Res:Schedule isAtEndOfTime", ScheduleString_is_AtEndOfTime.ToString, 34)
    End Function
@@ -287,8 +287,8 @@ Public Class TimeScheduler_cls
                Dim TS_SingleItem_ParKeySeparatorValue_strArray() As String = ScheduleSegmentLastAnalysedSingleItem.Split({"="}, StringSplitOptions.RemoveEmptyEntries)
 
                If TS_SingleItem_ParKeySeparatorValue_strArray.GetUpperBound(0) = 1 Then
-                  Dim Par As String = TS_SingleItem_ParKeySeparatorValue_strArray.GetValue(0)
-                  Dim Value As String = TS_SingleItem_ParKeySeparatorValue_strArray.GetValue(1)
+                  Dim Par As String = TS_SingleItem_ParKeySeparatorValue_strArray(0)
+                  Dim Value As String = TS_SingleItem_ParKeySeparatorValue_strArray(1)
 
                   If Par.Trim <> "" And Value.Trim <> "" Then   ' Key und Wert muss angegeben sein
 
