@@ -109,8 +109,7 @@ Namespace JF_Ora
 
         ''' <summary>Get a TnsItem_cls copy  based on TnsItem_Name_p to TnsItem_Obj_p based on the TnsItem name search for </summary>
         Public Function TnsItemCopy(ByVal TnsItem_Name_p As String, ByRef TnsItem_Obj_p As TnsItem_cls) As Boolean
-            Dim TnsItem_tmp As New TnsItem_cls
-            TnsItem_tmp = TnsItem(TnsItem_Name_p)
+            Dim TnsItem_tmp As TnsItem_cls = TnsItem(TnsItem_Name_p)
 
             With TnsItem_Obj_p
                 .RestetToDefaultValue()
